@@ -133,7 +133,7 @@ READ_VALUE:
 
                 If lngRetVal = 0 Then
 
-                    i_Lp = InStr(str_Data, Chr$(0))
+                    i_Lp = InStr(str_Data, Chr(0))
                     If i_Lp > 0 Then
                         g_Get_RegValue = Left$(str_Data, i_Lp - 1)
                     Else
@@ -343,7 +343,7 @@ READ_VALUE:
 
 		Dim intZeroPos As Short
 
-		intZeroPos = InStr(strString, Chr$(0))
+		intZeroPos = InStr(strString, Chr(0))
 		If intZeroPos > 0 Then
 			StripTerminator = Left$(strString, intZeroPos - 1)
 		Else
@@ -447,4 +447,52 @@ READ_VALUE:
 		Loop
         gGetAllUserName = str_UserName
 	End Function
+
+    '*************************************************************************
+    ' NAME: sw_Install_Detect
+    ' PARAMETER: regPath(Input): "HKEY_...\키경로\값이름"
+    ' RETURN: 레지스트리 값, 없으면 "0"
+    '*************************************************************************
+    Public Function sw_Install_Detect(ByVal regPath As String) As String
+        Dim keyPath As String = ""
+        Dim hKey As Long = sw_Reg_Hive(regPath, keyPath)
+        Dim pos As Integer = InStrRev(keyPath, "\")
+        sw_Install_Detect = "0"
+        If hKey = 0 Or pos = 0 Then Exit Function
+        Dim str_Value As String = g_Get_RegValue(hKey, Left(keyPath, pos - 1), Mid(keyPath, pos + 1))
+        If Trim(str_Value) <> "" Then sw_Install_Detect = Trim(str_Value)
+    End Function
+
+    '*************************************************************************
+    ' NAME: sw_Install_regKeyFind
+    ' PARAMETER: regPath(Input): "HKEY_...\키경로" 또는 "HKEY_...\키경로\값이름"
+    ' RETURN: 키 또는 값이 있으면 True
+    '*************************************************************************
+    Public Function sw_Install_regKeyFind(ByVal regPath As String) As Boolean
+        Dim keyPath As String = ""
+        Dim hKey As Long = sw_Reg_Hive(regPath, keyPath)
+        If hKey = 0 Then Return False
+        If g_Exist_REGKey(hKey, keyPath) Then Return True
+        Return sw_Install_Detect(regPath) <> "0"
+    End Function
+
+    ' "HKEY_LOCAL_MACHINE\..." 의 HKEY 상수, keyPath 에 나머지 경로
+    Private Function sw_Reg_Hive(ByVal regPath As String, ByRef keyPath As String) As Long
+        Dim pos As Integer = InStr(Trim(regPath), "\")
+        If pos = 0 Then Return 0
+        keyPath = Mid(Trim(regPath), pos + 1)
+        Select Case UCase(Left(Trim(regPath), pos - 1))
+            Case "HKEY_LOCAL_MACHINE"
+                Return HKEY_LOCAL_MACHINE
+            Case "HKEY_CURRENT_USER"
+                Return HKEY_CURRENT_USER
+            Case "HKEY_CLASSES_ROOT"
+                Return HKEY_CLASSES_ROOT
+            Case "HKEY_USERS"
+                Return HKEY_USERS
+            Case "HKEY_CURRENT_CONFIG"
+                Return HKEY_CURRENT_CONFIG
+        End Select
+        Return 0
+    End Function
 End Module

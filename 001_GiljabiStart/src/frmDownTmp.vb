@@ -69,7 +69,7 @@ Friend Class frmDownTmp
             If MsgBoxResult = Microsoft.VisualBasic.MsgBoxResult.Yes Then
 
                 ''20090126 = 다운로드 중지
-                bDone = True
+                modDownloading.bDone = True
                 frmTrans.Hide()
                 Me.Hide()
                 ' Alt+F4 clears current and totsetup through g_Set_Ini_User. The close button

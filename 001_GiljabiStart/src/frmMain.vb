@@ -100,7 +100,7 @@ Friend Class frmMain
         ' Compared case-sensitively, unlike the two checks above; only lowercase "cancel" sets
         ' bDone.
         If sdowncommand = "cancel" Then
-            bDone = True
+            modDownloading.bDone = True
         End If
 
     End Sub
@@ -159,13 +159,13 @@ ErrorHandler:
         ' bReStart stays True while a check runs, and the double-click handler ignores clicks
         ' until it is cleared.
         bReStart = True
-        Update_Site_ConCheck()
+        modDownloading.Update_Site_ConCheck()
 
         Call delete_file(virtual_path)
 
         System.Windows.Forms.Application.DoEvents()
 
-        User_Current_Job = Trim(g_read_Ini_User("userinfo", "giljabi_job", ""))
+        modDownloading.User_Current_Job = Trim(g_read_Ini_User("userinfo", "giljabi_job", ""))
 
         System.Windows.Forms.Application.DoEvents()
 
@@ -235,7 +235,7 @@ ErrorHandler:
         System.Windows.Forms.Application.DoEvents()
 
         ' Writes back the giljabi_job value read before pnp.exe and the hotfix tool ran.
-        g_Set_Ini_User("userinfo", "giljabi_job", User_Current_Job, "")
+        g_Set_Ini_User("userinfo", "giljabi_job", modDownloading.User_Current_Job, "")
         System.Windows.Forms.Application.DoEvents()
 
         Call GetPNP_Run()
@@ -843,7 +843,7 @@ ErrorHandler:
 
         tmp_strTrayMsg = g_read_Ini("command", "cmd", System.IO.Directory.GetDirectoryRoot(System.IO.Directory.GetCurrentDirectory) + "lg_swupdate\update\down.ini")
         If tmp_strTrayMsg = "cancel" Then
-            bDone = True
+            modDownloading.bDone = True
         End If
 
         ' NotifyIcon.Text throws ArgumentException above 63 characters on .NET Framework 4.5, so
@@ -913,7 +913,7 @@ ErrorHandler:
 
         Timer4.Enabled = True
 
-        bDone = True
+        modDownloading.bDone = True
 
         User_DownloadFile_TotCount = 0
         User_DownloadFile_CurCount = 0

@@ -70,6 +70,25 @@ End_FUN:
         System.Windows.Forms.Application.DoEvents()
     End Function
 
+    '----------------------------------------------------------------------------------------------
+    '장치 유형 확인: parValue (쉼표로 구분한 장치 ID) 중 하나가 driver.xml 의 장치에 있으면 True
+    '----------------------------------------------------------------------------------------------
+    Public Function Get_Devicetype(ByVal parMode As String, ByVal parValue As String) As Boolean
+        Dim i As Short
+        Dim dev_Arr() As String = Split(parValue, ",")
+        Dim j As Integer
+        Get_Devicetype = False
+        For i = 0 To HWKey_Count
+            For j = 0 To UBound(dev_Arr)
+                If Trim(dev_Arr(j)) <> "" And HwKey_id_Array(i) <> "" Then
+                    If InStr(1, UCase(HwKey_id_Array(i)), UCase(Trim(dev_Arr(j)))) > 0 Then
+                        Return True
+                    End If
+                End If
+            Next
+        Next
+    End Function
+
     Public Sub Get_User_All_DVS_id()
 
         Dim Xdoc As XmlDocument
@@ -727,7 +746,7 @@ Err_File_Load:
                             ' A one-element value that contains %windir% anywhere is used as a
                             ' whole path with %windir% replaced. The result is uppercased, which
                             ' Windows file lookup ignores.
-                            If InStr(UCase(Trim(giArr(0))), UCase("%windir%"), 1) > 0 And UBound(giArr) = 0 Then
+                            If InStr(UCase(Trim(giArr(0))), UCase("%windir%"), CompareMethod.Text) > 0 And UBound(giArr) = 0 Then
                                 BinPath = Replace(UCase(giArr(0)), UCase("%windir%"), Trim(g_Get_WindowsDir))
                             End If
                             Select Case parStr
@@ -764,7 +783,7 @@ Err_File_Load:
                                     BinPath = Win_Sys64dir & giArr(1)
 
                             End Select
-                            If InStr(UCase(Trim(giArr(0))), UCase("%windir%"), 1) > 0 And UBound(giArr) = 0 Then
+                            If InStr(UCase(Trim(giArr(0))), UCase("%windir%"), CompareMethod.Text) > 0 And UBound(giArr) = 0 Then
                                 BinPath = Replace(UCase(giArr(0)), UCase("%windir%"), Trim(g_Get_WindowsDir))
                             End If
                             If (Trim(UCase(reg_key)) = UCase("date")) Then

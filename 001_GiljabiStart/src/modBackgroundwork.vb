@@ -11,6 +11,10 @@ Module modBackgroundwork
     Public bTotalCount As Boolean
     Public bCancel As Boolean
 
+    Function CountCPUCore() As Integer
+        CountCPUCore = Environment.ProcessorCount
+    End Function
+
     Sub StartBackgroundWorker(ByVal bTot As Boolean)
         bCancel = False
 

@@ -739,7 +739,7 @@ RETRY_DOWN:
         User_Download_ErrStr = ""
         k = 0
         User_Download_OK_Check = False
-        bDone = False
+        modDownloading.bDone = False
         '기존폴더 존재확인 화일등록여부확인
         chk_down = True
         temp = Split(gGetAllUserName, ",")
@@ -758,7 +758,7 @@ RETRY_DOWN:
 
 
             '다운로드
-            Download(site_Name, Local_name, "", "")
+            modDownloading.Download(site_Name, Local_name, "", "")
         Else
             '다운로드
             Virtual_Download(site_Name, Local_name, tmpID)
@@ -767,7 +767,7 @@ RETRY_DOWN:
 
         ' Waits until bDone becomes True, pumping messages every 50 ms. Nothing in this method
         ' sets bDone, so it has to change while DoEvents runs.
-        Do While bDone = False                          '다운완료
+        Do While modDownloading.bDone = False                          '다운완료
             System.Windows.Forms.Application.DoEvents()
             System.Threading.Thread.Sleep(50)
         Loop
@@ -801,7 +801,7 @@ RETRY_DOWN:
                     Exit Do
                 Else
                     System.Threading.Thread.Sleep(1000)
-                    Update_Site_ConCheck()
+                    modDownloading.Update_Site_ConCheck()
 
                     If i_Connect = True Then
                         ' Before retrying, the length of the partly written local file is taken

@@ -115,6 +115,11 @@ Module modFileSystemWatcher
         End Try
     End Sub
 
+    '가상화 파일 삭제: sPath 는 VirtualStore 폴더 (virtual_path)
+    Public Sub Delete_file(ByVal sPath As String)
+        DeleteVirtual()
+    End Sub
+
     'virtual stroe에 생성된 giljabi 폴더를 삭제한다.
     Public Sub DeleteVirtual()
         Dim vPath, vgiljabi As String

@@ -77,7 +77,7 @@ LiveErr:
         site_TmpName = Trim(g_WS_Decrypt(site_TmpName))
 
         site_file_tmp = site_TmpName & "/auto_four"
-        Update_Site_ConCheck()
+        modDownloading.Update_Site_ConCheck()
         If i_Connect = True Then
             User_Giljabi_Model = Get_User_Giljabi_Model()
             If User_Giljabi_Model = "" Then
@@ -112,6 +112,7 @@ LiveErr:
     Public Function chkModuleVer(ByVal address As String) As Boolean
         On Error GoTo modVerErr
         Dim bret As Boolean
+        Dim fileVer As String
 
         chkModuleVer = False
         If g_Exist_File(My.Application.Info.DirectoryPath & "\filever.dat") = True Then
@@ -121,7 +122,7 @@ LiveErr:
 
         Dim file_tmp As String
         file_tmp = address & "/filever.dat"
-        bDone = False
+        modDownloading.bDone = False
         bret = DownLoad_HTTP(file_tmp, My.Application.Info.DirectoryPath & "\filever.dat")
 
         FileOpen(1, My.Application.Info.DirectoryPath & "\filever.dat", OpenMode.Input)
@@ -157,11 +158,11 @@ modVerErr:
         Dim lp As Integer
 
         file_tmp = address & "/update.dat"
-        bDone = False
+        modDownloading.bDone = False
         bret = DownLoad_HTTP(file_tmp, My.Application.Info.DirectoryPath & "\update.dat")
 
         file_tmp = address & "/filedate.ini"
-        bDone = False
+        modDownloading.bDone = False
         bret = DownLoad_HTTP(file_tmp, My.Application.Info.DirectoryPath & "\filedate.ini")
 
         If g_Exist_File(My.Application.Info.DirectoryPath & "\filedate_old.ini") = True Then

@@ -104,7 +104,7 @@ GETVallue:
     lResult = RegQueryValueEx(keyhand, strValue, 0, lValueType, MYDATA, lDataBufSize)
     If lResult = 0 Then
       ' Binary comparison is used instead of the module's Option Compare Text.
-      intZeroPos = InStr(MYDATA, Chr$(0), CompareMethod.Binary)
+      intZeroPos = InStr(MYDATA, Chr(0), CompareMethod.Binary)
       If intZeroPos > 0 Then
         get_RegString = Left$(MYDATA, intZeroPos - 1)
       Else
@@ -167,7 +167,7 @@ GETVallue:
     lValueType = 0
     lResult = RegQueryValueEx(keyhand, strValue, 0, lValueType, MYDATA, lDataBufSize)
     If lResult = 0 Then
-      intZeroPos = InStr(MYDATA, Chr$(0), CompareMethod.Binary)
+      intZeroPos = InStr(MYDATA, Chr(0), CompareMethod.Binary)
       If intZeroPos > 0 Then
         get_RegString_Hotfix = Left$(MYDATA, intZeroPos - 1)
       Else
@@ -211,7 +211,7 @@ RegResult9:
   Public Function StripTerminator(ByVal strString As String) As String
     Dim intZeroPos As Integer
 
-    intZeroPos = InStr(strString, Chr$(0), CompareMethod.Binary)
+    intZeroPos = InStr(strString, Chr(0), CompareMethod.Binary)
     If intZeroPos > 0 Then
       StripTerminator = Left$(strString, intZeroPos - 1)
     Else

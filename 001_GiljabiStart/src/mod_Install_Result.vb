@@ -85,4 +85,20 @@ Module mod_Install_Result
     End Sub
 
 
+    '-----------------------------------------------------------------------------------
+    '설치를 실행한 항목 (runsetup="1") 의 설치 결과를 up_his.xml 에 기록, setupsrc 를 CD 구분으로 사용
+    '-----------------------------------------------------------------------------------
+    Public Sub Get_RunSetup_Check()
+        Dim xmlDoc As New Xml.XmlDocument
+        Dim xmlNode As Xml.XmlNode
+        On Error GoTo Exit_Sub
+
+        xmlDoc.Load(Inst_Path_V_User & "up_list_1.xml")
+        For Each xmlNode In xmlDoc.SelectNodes("//item[@runsetup='1']")
+            Call Set_Update_OK_Detail(xmlNode.Attributes.GetNamedItem("id").Value, Date.Now.ToString, xmlNode.Attributes.GetNamedItem("setupsrc").Value)
+        Next
+Exit_Sub:
+        xmlDoc = Nothing
+    End Sub
+
 End Module

@@ -1,5 +1,4 @@
 Module mod_List_Del
-    Public BE_List_Detect As Boolean
     ''' <summary>
     ''' Removes each item of up_list_1.xml whose id is not pending in up_down_tmp.xml, or for which
     ''' BE_List_Detect is True after Before_Status_Check.

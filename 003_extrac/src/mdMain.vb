@@ -5,7 +5,7 @@ Imports System.IO
 Imports System.Threading
 Module mdMain
 
-    Private Declare Function ExtractFiles Lib "advpack.dll" (ByRef pszCabName As String, ByRef pszExpandDir As String, ByVal dwFlags As Long, ByRef pszFileList As String, ByVal lpReserved As Object, ByVal dwReserved As Long) As Long
+    Private Declare Function ExtractFiles Lib "advpack.dll" (ByVal pszCabName As String, ByVal pszExpandDir As String, ByVal dwFlags As Long, ByVal pszFileList As String, ByVal lpReserved As Long, ByVal dwReserved As Long) As Long
     Public Sub Main()
         Dim cmdline As String
         Dim splaa() As String

@@ -102,7 +102,7 @@ Module modRegistryAPI
 
             If success = ERROR_SUCCESS Then
                 ' Once open, query the data in the key
-                lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, lValueType, vbNullString, lDataBufferSize)
+                lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, lValueType, Space(lDataBufferSize), lDataBufferSize)
                 If lResult = ERROR_SUCCESS Then bFound = True
             End If
         End If
@@ -112,7 +112,7 @@ Module modRegistryAPI
 
             If success = ERROR_SUCCESS Then
                 ' Once open, query the data in the key
-                lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, lValueType, vbNullString, lDataBufferSize)
+                lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, lValueType, Space(lDataBufferSize), lDataBufferSize)
             End If
 
             ' The 64-bit view is tried when either the open or the size query failed in the 32-bit
@@ -125,7 +125,7 @@ Module modRegistryAPI
                 End If
 
                 ' Once open, query the data in the key
-                lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, lValueType, vbNullString, lDataBufferSize)
+                lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, lValueType, Space(lDataBufferSize), lDataBufferSize)
                 If lResult <> ERROR_SUCCESS Then
                     Return Ret
                 End If
@@ -141,7 +141,7 @@ Module modRegistryAPI
 
         If lResult = ERROR_SUCCESS Then
             ' The reported size includes the NUL, so the text is cut at the first NUL.
-            sPos = InStr(strBuffer, Chr$(0), CompareMethod.Binary)
+            sPos = InStr(strBuffer, Chr(0), CompareMethod.Binary)
 
             If sPos > 0 Then
                 Ret = Left$(strBuffer, sPos - 1)
@@ -158,7 +158,7 @@ Module modRegistryAPI
     ''' </summary>
     Public Function StripTerminator(ByVal strString As String) As String
         Dim intZeroPos As Integer
-        intZeroPos = InStr(strString, Chr$(0), CompareMethod.Binary)
+        intZeroPos = InStr(strString, Chr(0), CompareMethod.Binary)
         If intZeroPos > 0 Then
             StripTerminator = Left$(strString, intZeroPos - 1)
         Else
