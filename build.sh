@@ -1,7 +1,7 @@
 #!/bin/bash
 # Builds the three programs, the isNetCheck library, the stand-ins in stubs/ and the tests.
-# "bash build.sh test" then runs all tests (they start the programs, so run it under X:
-# xvfb-run -a bash build.sh test).
+# "bash build.sh test" then starts the update server stand-in and runs all tests (they start the
+# programs, so run it under X: xvfb-run -a bash build.sh test).
 set -e
 cd "$(dirname "$0")"
 for project in 001_GiljabiStart/src/GiljabiStart.vbproj 002_WindowsApplication1/src/App.vbproj \
@@ -10,7 +10,8 @@ for project in 001_GiljabiStart/src/GiljabiStart.vbproj 002_WindowsApplication1/
     dotnet build -nologo -v q "$project"
 done
 if [ "$1" = test ]; then
-    export MONO_IOMAP=all
+    bash stubs/server/serve.sh
+    export MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit
     mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
         tests/*/bin/Debug/net48/*.Tests.dll -noshadow -parallel none -xml tests/TestResults.xml
 fi

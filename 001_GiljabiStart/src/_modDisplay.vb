@@ -13,8 +13,8 @@ Module _modDisplay
     Public Function g_TransparentWinodow(ByVal formName As Object, ByVal x As Integer, ByVal y As Integer, Optional ByVal sgValue As Single = 1) As Boolean
 
         With formName
-                .Top = x
-                .Left = y
+                .Left = x
+                .Top = y
                 .Opacity = sgValue
         End With
     End Function

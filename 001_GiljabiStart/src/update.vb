@@ -10,7 +10,7 @@ Module update
     Public Exist_Attr_Class As Boolean
     Private Declare Function ExtractFiles Lib "advpack.dll" (ByVal pszCabName As String, ByVal pszExpandDir As String, _
             ByVal dwFlags As Long, ByVal pszFileList As String, _
-            ByVal lpReserved As Object, ByVal dwReserved As Long) As Long
+            ByVal lpReserved As Long, ByVal dwReserved As Long) As Long
 
     Public Sub Get_Update_Info()
 
@@ -1222,7 +1222,6 @@ try_sw_check:
                 parSetup = 1
             End If
 
-            parDetectId = Replace(parDetectId, "&", "&amp;", 1, -1, CompareMethod.Text)
             down_list_XMLDoc.Load(Inst_Path_V_User & "up_list_1.xml")
 
             xml_root_node = down_list_XMLDoc.SelectSingleNode("root")
