@@ -28,8 +28,8 @@ while IFS='"' read -r _ name _ size _ path _; do
     yes "$name" | head -c "$size" > "$www/drvdata/$path/$name"
 done
 
-if [ -f "$run/nginx.pid" ] && kill -0 "$(cat "$run/nginx.pid")" 2>/dev/null; then
-    exit 0
+if [ -f "$run/nginx.pid" ] && kill "$(cat "$run/nginx.pid")" 2>/dev/null; then
+    sleep 1
 fi
 sed -e "s|__RUN__|$run|g" -e "s|__ROOT__|$www|g" -e "s|__PORT__|$port|g" "$here/nginx.conf" > "$run/nginx.conf"
 nginx -p "$run" -e "$run/error.log" -c "$run/nginx.conf"
