@@ -755,8 +755,8 @@ ErrorHandler:
         If bmnuRefresh = True Then
             bmnuRefresh = False
 
-            ' bCheckDownloading is set only in Load and cleared below, so this block runs at most
-            ' once after each Load.
+            ' bCheckDownloading is set in Load, so this block runs on every refresh request after
+            ' it.
             If bCheckDownloading Then
 
                 xmlDoc.OpenXML(Inst_Path & "msg_lang.xml", clsXML.OpenXMLDoc.oxFile)
@@ -806,7 +806,6 @@ ErrorHandler:
                 xmlDoc = Nothing
 
                 bmnuRefresh = False
-                bCheckDownloading = False
             End If
         End If
 

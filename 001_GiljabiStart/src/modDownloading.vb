@@ -386,7 +386,7 @@ L:
             End If
             ltmpTime = Timer
 
-            sngTimeLeft = (User_FileDown_TotSize - User_FileDown_CurSize) / sngSpeed
+            If sngSpeed > 0 Then sngTimeLeft = (User_FileDown_TotSize - User_FileDown_CurSize) / sngSpeed
 
             frmDownTmp.lbl_RemainTime.Text = FormatTime(CInt(sngTimeLeft)) & " " & frmDownTmp.lbl_Remain.Text
 
