@@ -11,7 +11,7 @@ for project in 001_GiljabiStart/src/GiljabiStart.vbproj 002_WindowsApplication1/
 done
 if [ "$1" = test ]; then
     bash stubs/server/serve.sh
-    export MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit
+    export MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit MONO_MANAGED_WATCHER=1
     mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
         tests/*/bin/Debug/net48/*.Tests.dll -noshadow -parallel none -xml tests/TestResults.xml
 fi

@@ -41,7 +41,12 @@ for lang in ("kor", "eng"):
         bmp(os.path.join(sys.argv[1], lang, name), w, h)
 PY
 
-[ -f "$windir/peltara.ini" ] || printf '[userinfo]\nsitename=http://127.0.0.1:%s\n' "$port" > "$windir/peltara.ini"
+# the installed module version and date, as the live-version check compares them with the server
+[ -f "$windir/peltara.ini" ] ||
+    printf '[userinfo]\nsitename=http://127.0.0.1:%s\nfilever=1.0.0\nfiledate=20100101\n' "$port" > "$windir/peltara.ini"
+# server.dat: the server's address, encoded by the program's own encoder
+csharp -e "print(System.Reflection.Assembly.LoadFrom(\"$inst/GiljabiStart.exe\").GetType(\"GiljabiStart._modSecurity\").GetMethod(\"g_WS_Encrypt\").Invoke(null, new object[] {\"http://127.0.0.1:$port\"}));" \
+    > "$inst/server.dat"
 [ -f "$inst/user/$user/user_setting.ini" ] ||
     printf '[userinfo]\nopt=%s\n' "${GILJABI_OPT:-1}" > "$inst/user/$user/user_setting.ini"
 

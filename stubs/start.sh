@@ -11,5 +11,5 @@ bash "$top/stubs/install.sh" /lg_swupdate
 bash "$top/stubs/server/serve.sh"
 
 cd /lg_swupdate
-export MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit
+export MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit MONO_MANAGED_WATCHER=1
 if [ -n "$DISPLAY" ]; then exec mono GiljabiStart.exe; else exec xvfb-run -a mono GiljabiStart.exe; fi

@@ -63,6 +63,7 @@ Friend Class frmMain
                 ' nothing here. Changed can fire several times for one write, so each action below
                 ' must be harmless to repeat.
                 watch2.Filter = "down.ini"
+                watch2.SynchronizingObject = Me
                 AddHandler watch2.Changed, AddressOf downOnChanged
                 watch2.EnableRaisingEvents = True
 
