@@ -121,7 +121,7 @@ Friend Class frmMSGShow
         ImgExit.Image = Nothing
 
         If Moving Then
-            SetBounds(VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Left) + X - mx), VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Top) + Y - my_Renamed), 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
+            SetBounds(Me.Left + X - mx, Me.Top + Y - my_Renamed, 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
         End If
     End Sub
     Private Sub msgShow_MouseUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp

@@ -27,9 +27,27 @@ Public Class TrayAndControlTests
         Loop
     End Sub
 
-    ' A click as the user makes it: the control's Click event, which the form's handler joins.
+    ' Mouse input as the user gives it: the control's event, which the form's handler joins.
+    Private Shared Sub Raise(ByVal control As Windows.Forms.Control, ByVal name As String, ByVal e As EventArgs)
+        GetType(Windows.Forms.Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {e})
+    End Sub
+
     Private Shared Sub Click(ByVal control As Windows.Forms.Control)
-        GetType(Windows.Forms.Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
+        Raise(control, "OnClick", EventArgs.Empty)
+    End Sub
+
+    ' Once it has slid in, the popup follows the mouse while the button is held.
+    <Fact>
+    Public Sub PopupDragsWithTheMouse()
+        user_Msg.Get_Opt_Msg("opt1_msg1")
+        Pump(Function() modMain.Form_Show)
+        Dim popup As frmMSGShow = MyProject.Forms.frmMSGShow
+        Dim left As Integer = popup.Left, top As Integer = popup.Top
+        Raise(popup, "OnMouseDown", New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 10, 10, 0))
+        Raise(popup, "OnMouseMove", New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 0, 60, 40, 0))
+        Raise(popup, "OnMouseUp", New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 60, 40, 0))
+        Assert.Equal({left + 50, top + 30}, {popup.Left, popup.Top})
+        popup.ImgExit_Click(popup.ImgExit, EventArgs.Empty)
     End Sub
 
     <Fact>
