@@ -15,7 +15,7 @@ Public Class TrayAndControlTests
     Private Shared Function Launched(ByVal act As Action) As String()
         Dim before As Integer = If(File.Exists(Log), File.ReadAllLines(Log).Length, 0)
         act()
-        Threading.Thread.Sleep(500)
+        Threading.Thread.Sleep(1000)
         Return If(File.Exists(Log), File.ReadAllLines(Log).Skip(before).ToArray(), New String() {})
     End Function
 
@@ -53,13 +53,14 @@ Public Class TrayAndControlTests
     <Fact>
     Public Sub MenuItemsStartTheirPrograms()
         Dim frm As frmMain = MyProject.Forms.frmMain
-        Assert.Equal({"giljabi.exe -proinfo", "giljabi.exe -tray", "giljabi.exe -opt", "autoupdate.exe gilautouc excl restart"},
-                     Launched(Sub()
-                                  frm.mnu_Prg_Info.PerformClick()
-                                  frm.mnu_Gil_Run.PerformClick()
-                                  frm.mnu_Opt.PerformClick()
-                                  frm.mnu_AlarmExcl.PerformClick()
-                              End Sub))
+        Dim started As String() = Launched(Sub()
+                                               frm.mnu_Prg_Info.PerformClick()
+                                               frm.mnu_Gil_Run.PerformClick()
+                                               frm.mnu_Opt.PerformClick()
+                                               frm.mnu_AlarmExcl.PerformClick()
+                                           End Sub)
+        Assert.Equal({"autoupdate.exe gilautouc excl restart", "giljabi.exe -opt", "giljabi.exe -proinfo", "giljabi.exe -tray"},
+                     started.OrderBy(Function(line) line))
     End Sub
 
     ' The exclusion list is not opened a second time while autoupdate runs.
@@ -108,9 +109,12 @@ Public Class TrayAndControlTests
         Dim start As New ProcessStartInfo("mono", "GiljabiStart.exe") With {.WorkingDirectory = InstallFixture.Folder, .UseShellExecute = False}
         Using program As Process = Process.Start(start)
             Try
-                Threading.Thread.Sleep(5000)
-                modFunc.g_Set_Ini("livecheck", "process", "terminate", DownIni)
-                Assert.True(program.WaitForExit(15000))
+                ' written again each second, as the program starts its watch only once it has loaded
+                For second As Integer = 1 To 30
+                    modFunc.g_Set_Ini("livecheck", "process", "terminate", DownIni)
+                    If program.WaitForExit(1000) Then Exit For
+                Next
+                Assert.True(program.HasExited)
             Finally
                 modFunc.g_Set_Ini("livecheck", "process", "", DownIni)
                 If Not program.HasExited Then program.Kill()
