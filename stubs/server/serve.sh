@@ -1,6 +1,8 @@
 #!/bin/bash
 # Stand-in for the update server: lays out its folder (stubs/server/www) as the client asks for
-# it and serves it with nginx on 127.0.0.1:$GILJABI_PORT (default 8199).
+# it and serves it with nginx on 127.0.0.1:$GILJABI_PORT (default 8199). GILJABI_FILEVER and
+# GILJABI_FILEDATE (1.0.0, 20100101) are the module version and file date it announces to the
+# live-version check.
 set -e
 here="$(cd "$(dirname "$0")" && pwd)"
 port="${GILJABI_PORT:-8199}"
