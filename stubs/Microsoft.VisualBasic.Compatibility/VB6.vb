@@ -4,28 +4,29 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
     Public Enum FormShowConstants
         Modeless = 0
-        Modal = 1
     End Enum
 
     Public Module Support
 
-        ' Twips are 1/1440 inch; the screen's resolution gives the twips in one pixel.
-        Private Function Dpi(ByVal horizontal As Boolean) As Single
+        ' Twips are 1/1440 inch; the screen's resolution, read once, gives the twips in one pixel.
+        Private ReadOnly ScreenDpi As SizeF = ReadScreenDpi()
+
+        Private Function ReadScreenDpi() As SizeF
             Try
                 Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
-                    If horizontal Then Return g.DpiX Else Return g.DpiY
+                    Return New SizeF(g.DpiX, g.DpiY)
                 End Using
             Catch
-                Return 96
+                Return New SizeF(96, 96)
             End Try
         End Function
 
         Public Function TwipsPerPixelX() As Single
-            Return 1440 / Dpi(True)
+            Return 1440 / ScreenDpi.Width
         End Function
 
         Public Function TwipsPerPixelY() As Single
-            Return 1440 / Dpi(False)
+            Return 1440 / ScreenDpi.Height
         End Function
 
         Public Function TwipsToPixelsX(ByVal X As Double) As Double
@@ -54,12 +55,8 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Function
 
         Public Sub ShowForm(ByVal Form As Form, ByVal Modal As FormShowConstants, ByVal OwnerForm As Form)
-            If Modal = FormShowConstants.Modal Then
-                Form.ShowDialog(OwnerForm)
-            Else
-                If OwnerForm IsNot Nothing AndAlso OwnerForm IsNot Form Then Form.Owner = OwnerForm
-                Form.Show()
-            End If
+            If OwnerForm IsNot Nothing AndAlso OwnerForm IsNot Form Then Form.Owner = OwnerForm
+            Form.Show()
         End Sub
 
         ' VB6 format strings: in a date, "m" next to "h" or "s" and "n" stand for minutes and "h"
@@ -79,7 +76,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                         Case "m"c
                             Dim before As String = net.ToString().TrimEnd(":"c)
                             Dim after As String = Style.Substring(i + n).TrimStart(":"c)
-                            If before.EndsWith("H") Or before.EndsWith("h") Or after.ToLower().StartsWith("s") Then
+                            If before.EndsWith("H") Or after.ToLower().StartsWith("s") Then
                                 run = New String("m"c, Math.Min(n, 2))
                             Else
                                 run = New String("M"c, n)
