@@ -9,6 +9,10 @@ for project in 001_GiljabiStart/src/GiljabiStart.vbproj 002_WindowsApplication1/
         stubs/*/*.*proj tests/*/*.vbproj; do
     dotnet build -nologo -v q "$project"
 done
+# the helper runs through a hard link of mono named after it, as the README starts it
+mono="$(readlink -f "$(command -v mono)")"
+app=002_WindowsApplication1/src/bin/Debug/net48/App
+[ "$app" -ef "$mono" ] || ln -f "$mono" "$app" 2>/dev/null || cp "$mono" "$app"
 if [ "$1" = test ]; then
     bash stubs/server/serve.sh
     export MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit MONO_MANAGED_WATCHER=1

@@ -15,18 +15,35 @@ user="${GILJABI_USER:-$(id -un)}"
 windir="${windir:-$inst/windows}"
 bin="$top/001_GiljabiStart/src/bin/Debug/net48"
 
+tmp="$(mktemp -d)"
+trap 'rm -rf "$tmp"' EXIT
+
+# A running copy has the assemblies and libraries mapped: a file already the same is left, a
+# changed one goes in as a new file (put SRC DEST; put_all SRC_FOLDER DEST_FOLDER).
+put() {
+    cmp -s "$1" "$2" || { cp "$1" "$2.new" && mv -f "$2.new" "$2"; }
+}
+put_all() {
+    (cd "$1" && find . -type f) | while read -r f; do mkdir -p "$2/${f%/*}" && put "$1/$f" "$2/$f"; done
+}
+
 mkdir -p "$inst/update" "$inst/v_user" "$inst/user/$user" "$windir"
-[ "$bin" -ef "$inst" ] || cp -r "$bin"/. "$inst"/
-cp -r "$top/stubs/install"/. "$inst"/
-mkdir -p "$inst/html/pool/kor" && cp "$inst/html/pool/eng"/* "$inst/html/pool/kor"/
-gcc -O2 -o "$inst/giljabi.exe" "$top/stubs/programs/standin.c"
-gcc -O2 -o "$inst/autoupdate.exe" "$top/stubs/programs/standin.c"
-gcc -O2 -o "$inst/kill_exe.exe" "$top/stubs/programs/kill_exe.c"
+[ "$bin" -ef "$inst" ] || put_all "$bin" "$inst"
+put_all "$top/stubs/install" "$inst"
+put_all "$inst/html/pool/eng" "$inst/html/pool/kor"
+gcc -O2 -o "$tmp/giljabi.exe" "$top/stubs/programs/standin.c"
+gcc -O2 -o "$tmp/autoupdate.exe" "$top/stubs/programs/standin.c"
+gcc -O2 -o "$tmp/kill_exe.exe" "$top/stubs/programs/kill_exe.c"
+# The program runs through a hard link of mono named after it (a copy where no link can be made):
+# Mono names other Mono processes by their executable file, so its check for a running copy finds
+# the first copy only that way.
+mono="$(readlink -f "$(command -v mono)")"
+[ "$inst/GiljabiStart" -ef "$mono" ] || ln -f "$mono" "$inst/GiljabiStart" 2>/dev/null || put "$mono" "$inst/GiljabiStart"
 
 # blank placeholder art the forms load (html\img\kor|eng\), at the sizes they cut their shapes
 # from. (Mono's Image.FromFile hands the program's backslash paths to GDI+ unmapped, so under
 # Mono the forms show without it; the forms' own error handling goes on.)
-python3 - "$inst/html/img" <<'PY'
+python3 - "$tmp/html/img" <<'PY'
 import os, struct, sys
 def bmp(path, w, h):
     data = b"\xff" * (((w * 3 + 3) // 4 * 4) * h)
@@ -46,7 +63,8 @@ PY
     printf '[userinfo]\nsitename=http://127.0.0.1:%s\nfilever=1.0.0\nfiledate=20100101\n' "$port" > "$windir/peltara.ini"
 # server.dat: the server's address, encoded by the program's own encoder
 csharp -e "print(System.Reflection.Assembly.LoadFrom(\"$inst/GiljabiStart.exe\").GetType(\"GiljabiStart._modSecurity\").GetMethod(\"g_WS_Encrypt\").Invoke(null, new object[] {\"http://127.0.0.1:$port\"}));" \
-    > "$inst/server.dat"
+    > "$tmp/server.dat"
+put_all "$tmp" "$inst"
 [ -f "$inst/user/$user/user_setting.ini" ] ||
     printf '[userinfo]\nopt=%s\n' "${GILJABI_OPT:-1}" > "$inst/user/$user/user_setting.ini"
 

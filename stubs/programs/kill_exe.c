@@ -1,6 +1,6 @@
 /* Stand-in for kill_exe.exe: ends the processes named by its argument (e.g. "giljabiStart.exe"),
- * matched without regard to case against the program file, or against the assembly a Mono
- * process runs. */
+ * matched without regard to case against the program file, with or without ".exe" (a program run
+ * through a link of mono named after it), or against the assembly a Mono process runs. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -26,7 +26,8 @@ static int runs(pid_t pid, const char *name)
     snprintf(path, sizeof path, "/proc/%d/exe", (int)pid);
     if ((n = readlink(path, buf, sizeof buf - 1)) <= 0) return 0;
     buf[n] = 0;
-    if (strcasecmp(base(buf), name) == 0) return 1;
+    n = strlen(base(buf));
+    if (strncasecmp(base(buf), name, n) == 0 && (!name[n] || strcasecmp(name + n, ".exe") == 0)) return 1;
     if (strncmp(base(buf), "mono", 4) != 0) return 0;
     snprintf(path, sizeof path, "/proc/%d/cmdline", (int)pid);
     if (!(f = fopen(path, "r"))) return 0;

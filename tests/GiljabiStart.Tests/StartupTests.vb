@@ -36,4 +36,29 @@ Public Class StartupTests
         Assert.Equal("Exit", frm.mnu_Exit.Text)
     End Sub
 
+    ' Started as the README starts it (stubs/start.sh), a second copy ends at once while the first
+    ' runs on.
+    <Fact>
+    Public Sub SecondStartEndsWhileTheFirstRuns()
+        Dim start As New ProcessStartInfo("bash", InstallFixture.Top & "/stubs/start.sh") With {.UseShellExecute = False}
+        start.EnvironmentVariables.Remove("windir")
+        Using first As Process = Process.Start(start)
+            Try
+                ' start.sh becomes the program once it has laid out the install (Mono names a
+                ' process it started by the program's path)
+                For tries As Integer = 1 To 60
+                    If first.WaitForExit(1000) OrElse IO.Path.GetFileName(Process.GetProcessById(first.Id).ProcessName) = "GiljabiStart" Then Exit For
+                Next
+                Using second As Process = Process.Start(start)
+                    Dim ended As Boolean = second.WaitForExit(30000)
+                    If Not ended Then second.Kill()
+                    Assert.True(ended)
+                End Using
+                Assert.False(first.HasExited)
+            Finally
+                If Not first.HasExited Then first.Kill()
+            End Try
+        End Using
+    End Sub
+
 End Class
