@@ -102,6 +102,7 @@ Module _modDisplay
         uPath.AddPolygon(capPO4)
 
         frm.Region = New Region(uPath)
+        uPath.Dispose()
 
     End Sub
     ''' <summary>
@@ -177,6 +178,7 @@ Module _modDisplay
         uPath.AddPolygon(capPO4)
 
         frm.Region = New Region(uPath)
+        uPath.Dispose()
 
     End Sub
 End Module

@@ -216,6 +216,8 @@ Module _modDownload
 
                     Catch ex As Exception
                         bDownload = False
+                        bResult = False
+                        Exit For
                     End Try
 
                     If bDownload Then
@@ -281,7 +283,7 @@ Module _modDownload
                                         rspHttp.Close()
 
                                         System.Threading.Thread.Sleep(50)
-                                        bResult = True
+                                        bResult = Not g_IsStopDownload
                                         Exit While
                                     End If
 
@@ -297,6 +299,7 @@ Module _modDownload
                                     totalPos = current_BYTESIN
 
                                     If nRetry > 10 Then
+                                        timerSecond.Enabled = False
                                         Exit Function
                                     Else
                                         Continue Do
@@ -380,7 +383,7 @@ Module _modDownload
             Dim i As Integer
             Dim nGubunLen As Integer = Len(find_Gubun)
             Dim nWhatLen As Integer = Len(What)
-            For i = nWhatLen To nGubunLen Step -1
+            For i = nWhatLen + 1 To nGubunLen + 1 Step -1
                 If Mid(What, i - nGubunLen, nGubunLen) = find_Gubun Then
                     find_Data = IIf(find_Front, Left(What, i - nGubunLen - 2 + 1), Mid(What, i))
                     Exit Function
@@ -445,7 +448,7 @@ Module user_Msg_
 
     Public Sub TrayIcon_Msg(ByRef msg As String)
 
-        Dim mFrmMain As New frmMain()
+        Dim mFrmMain As frmMain = My.Forms.frmMain
 
         mFrmMain.NotifyIcon.Text = msg
 
@@ -462,7 +465,7 @@ Module user_Msg_
         Dim tmp() As String
 
         xmlDoc = New clsXML
-        xmlNode = vbNullString
+        xmlNode = Get_Language_Change()
         xmlDoc.OpenXML(Inst_Path & "msg_lang.xml", clsXML.OpenXMLDoc.oxFile)
         With frm
             .Frame1.text = xmlDoc.ReadNode("//" & xmlNode & "/opt_title")

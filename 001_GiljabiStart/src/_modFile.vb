@@ -28,7 +28,7 @@ Err_Proc:
             If Directory.Exists(sub_dir) = False Then
                 Directory.CreateDirectory(Left(filepath, InStrRev(filepath, "\", , CompareMethod.Text)))
             End If
-            File.Create(filepath, 1024, FileOptions.SequentialScan)
+            File.Create(filepath, 1024, FileOptions.SequentialScan).Close()
 
             ' Returns 1 when the file is created, -1 for an unsupported path format and 0 for
             ' other IO errors. All other exceptions reach the caller.
@@ -90,7 +90,7 @@ Err_Proc:
                     getDate = fs.CreationTimeUtc
             End Select
         Else
-            getDate = ""
+            getDate = Nothing
         End If
     End Function
     '파일저장날짜변경
@@ -119,8 +119,9 @@ Err_Proc:
                 Case "CTU"
                     fs.CreationTimeUtc = value
             End Select
+            setInformation = True
 
-        Else : setInformation = ""
+        Else : setInformation = False
         End If
     End Function
     Public Function g_Change_FileName(ByVal filepath As String, ByVal newName As String, ByVal overwrite As Boolean) As Integer

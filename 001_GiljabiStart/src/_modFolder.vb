@@ -10,9 +10,9 @@ Module _modFolder
     '    folderPath - full path added 
     Public Function existFolder(ByVal folderPath As String) As Boolean
         Dim path$
-        ' A dot anywhere in the path makes it count as a file path, so only the part up to and
+        ' A dot after the last backslash makes it count as a file path, so only the part up to and
         ' including the last backslash is checked; "C:\a\b.txt" checks "C:\a\".
-        If 0 < InStr(folderPath, ".", CompareMethod.Text) Then
+        If InStrRev(folderPath, "\", -1, CompareMethod.Text) < InStrRev(folderPath, ".", -1, CompareMethod.Text) Then
             path = Left$(folderPath, InStrRev(folderPath, "\", -1, CompareMethod.Text))
         Else
             path = folderPath
@@ -29,9 +29,9 @@ Module _modFolder
     '    folderPath - full path added 
     Public Function createFolder(ByVal folderPath As String) As Boolean
         Dim path$
-        ' Same rule as existFolder: any dot means a file path, so the folder up to the last
-        ' backslash is created instead.
-        If 0 < InStrRev(folderPath, ".", -1, CompareMethod.Text) Then
+        ' Same rule as existFolder: a dot after the last backslash means a file path, so the folder
+        ' up to the last backslash is created instead.
+        If InStrRev(folderPath, "\", -1, CompareMethod.Text) < InStrRev(folderPath, ".", -1, CompareMethod.Text) Then
             path = Left(folderPath, InStrRev(folderPath, "\", -1, CompareMethod.Text))
         Else
             path = folderPath
@@ -59,7 +59,7 @@ Module _modFolder
     Public Function setCurrentDir(ByVal path As String) As Boolean
         If Directory.Exists(path) Then
             Try
-                ChDrive("j")
+                If Mid(path, 2, 1) = ":" Then ChDrive(path)
                 ChDir(path)
                 setCurrentDir = True
             Catch dirNot As DirectoryNotFoundException
@@ -158,10 +158,9 @@ Module _modFolder
                                         bOverWrite)
                 Next
                 For Each nxtSFld In nxtFld.GetDirectories
-                    ' A subfolder call catches its own errors and its result is discarded, so the
-                    ' outer call can still return 1.
-                    g_Copy_Folder(sSourceFolder & "\" & nxtSFld.Name, _
-                                  sDestFolder & "\" & nxtSFld.Name, bOverWrite)
+                    ' A subfolder call catches its own errors; its -1 is passed on.
+                    If g_Copy_Folder(sSourceFolder & "\" & nxtSFld.Name, _
+                                  sDestFolder & "\" & nxtSFld.Name, bOverWrite) = -1 Then Return -1
                 Next
                 g_Copy_Folder = 1
             Else
@@ -259,6 +258,7 @@ Module _modFolder
                 ' The label stays empty when the drive is not ready or not found.
                 If d.IsReady = True Then
                     n_label = d.VolumeLabel
+                    getVolumeLabel = True
                 End If
                 Exit For
             End If

@@ -86,8 +86,8 @@ ErrFunction:
 		End If
 
 		' GetProcessesByName expects the name without ".exe", so the last four characters are
-		' dropped.
-		strExeName = Microsoft.VisualBasic.Left(strExeName, strExeName.Length - 4)
+		' dropped. A path not ending in ".exe" leaves the name empty, and nothing is found.
+		If strExeName <> "" Then strExeName = Microsoft.VisualBasic.Left(strExeName, strExeName.Length - 4)
 
 		oProcesses = System.Diagnostics.Process.GetProcessesByName(strExeName)
 
@@ -178,18 +178,23 @@ ErrFunction:
 		Dim modules As Diagnostics.ProcessModuleCollection
 		Dim module_ As Diagnostics.ProcessModule
 		For Each objProcess In proc
-			modules = objProcess.Modules
+			' A process whose modules cannot be read, such as the idle process or another user's,
+			' is skipped, as in getList.
+			Try
+				modules = objProcess.Modules
 
-			For nIndex = 0 To modules.Count - 1
-				module_ = CType(modules.Item(nIndex), Diagnostics.ProcessModule)
-				If UCase(module_.FileName) = UCase(processPath) Then
-					processName = objProcess.ProcessName
-					bRet = True
-					' This leaves only the module loop, so later processes are still scanned and a
-					' later match overwrites processName.
-					Exit For
-				End If
-			Next
+				For nIndex = 0 To modules.Count - 1
+					module_ = CType(modules.Item(nIndex), Diagnostics.ProcessModule)
+					If UCase(module_.FileName) = UCase(processPath) Then
+						processName = objProcess.ProcessName
+						bRet = True
+						' This leaves only the module loop, so later processes are still scanned and a
+						' later match overwrites processName.
+						Exit For
+					End If
+				Next
+			Catch ex As Exception
+			End Try
 		Next
 		findProcessPath = bRet
 	End Function
@@ -289,19 +294,23 @@ ErrFunction:
 		nDx = 0
 		ReDim arrResult(1)
 		For Each objProcess In processes
-			modules = objProcess.Modules
-			For nIndex2 = 0 To modules.Count - 1
-				module_ = CType(modules.Item(nIndex2), Diagnostics.ProcessModule)
-				If InStr(1, module_.ModuleName, searchString, CompareMethod.Text) > 0 Then
-					' The array always keeps one spare empty slot at the end; with no match it
-					' holds two empty entries.
-					ReDim Preserve arrResult(nDx + 1)
-					arrResult(nDx) = module_.ModuleName
-					nDx = nDx + 1
-				End If
-				' Only the first module, the executable itself, is tested.
-				Exit For
-			Next
+			' Processes whose modules cannot be read are skipped.
+			Try
+				modules = objProcess.Modules
+				For nIndex2 = 0 To modules.Count - 1
+					module_ = CType(modules.Item(nIndex2), Diagnostics.ProcessModule)
+					If InStr(1, module_.ModuleName, searchString, CompareMethod.Text) > 0 Then
+						' The array always keeps one spare empty slot at the end; with no match it
+						' holds two empty entries.
+						ReDim Preserve arrResult(nDx + 1)
+						arrResult(nDx) = module_.ModuleName
+						nDx = nDx + 1
+					End If
+					' Only the first module, the executable itself, is tested.
+					Exit For
+				Next
+			Catch ex As Exception
+			End Try
 		Next
 		searchProcess = arrResult
 	End Function
@@ -413,7 +422,10 @@ ErrFunction:
 
 		Exit Sub
 ERR_g_ShellWaitPnP:
-		' On failure the started process is ended rather than left running.
+		' On failure the started process is ended rather than left running. When the start itself
+		' failed there is none, and the error from Kill is ignored.
+		On Error GoTo -1
+		On Error Resume Next
 		myProcess.Kill()
 	End Sub
 

@@ -101,24 +101,27 @@ Module _modRegistry
                     lng_Return = RegOpenKey(hkey, keyPath, lnghKey)
                     If lng_Return = 0 Then
                         lngRetVal = RegQueryValueEx(lnghKey, key, 0&, _
-                           lngValueType, 0&, lngDataBufferSize)
+                           lngValueType, Space(lngDataBufferSize), lngDataBufferSize)
                         If lngRetVal = 0 Then
                             GoTo READ_VALUE
                         End If
+                        RegCloseKey(lnghKey)
                     End If
                 End If
-				lng_Return = RegOpenKeyEx(hkey, keyPath, 0&, &H2023F&, lnghKey)
+				lng_Return = RegOpenKeyEx(hkey, keyPath, 0&, &H20219&, lnghKey)
                 If lng_Return = 0 Then
                     lngRetVal = RegQueryValueEx(lnghKey, key, 0&, _
-                       lngValueType, 0&, lngDataBufferSize)
+                       lngValueType, Space(lngDataBufferSize), lngDataBufferSize)
                 End If
                 If lng_Return <> 0 Or lngRetVal <> 0 Then
-                    lng_Return = RegOpenKeyEx(hkey, keyPath, 0&, &H2013F&, lnghKey)
+                    If lng_Return = 0 Then RegCloseKey(lnghKey)
+                    lng_Return = RegOpenKeyEx(hkey, keyPath, 0&, &H20119&, lnghKey)
                     If lng_Return = 0 Then
                         lngRetVal = RegQueryValueEx(lnghKey, key, 0&, _
-                           lngValueType, 0&, lngDataBufferSize)
+                           lngValueType, Space(lngDataBufferSize), lngDataBufferSize)
                         If lngRetVal = 0 Then
                         Else
+                            RegCloseKey(lnghKey)
                             g_Get_RegValue = ""
                             Exit Function
                         End If
@@ -130,6 +133,7 @@ Module _modRegistry
 READ_VALUE:
                 str_Data = StrDup(lngDataBufferSize, " ")
                 lngRetVal = RegQueryValueEx(lnghKey, key, 0&, 0&, str_Data, lngDataBufferSize)
+                RegCloseKey(lnghKey)
 
                 If lngRetVal = 0 Then
 
@@ -199,9 +203,9 @@ READ_VALUE:
 		If InStr(1, modOS.User_Os, "64") > 0 Then
 			lng_Return = 0
 			lngRetVal = 1000
-			lngRetVal = RegOpenKeyEx(hkey, keyPath, 0&, &H2023F&, lngResult)
+			lngRetVal = RegOpenKeyEx(hkey, keyPath, 0&, &H20219&, lngResult)
 			If lngRetVal <> 0 Then
-				lngRetVal = RegOpenKeyEx(hkey, keyPath, 0&, &H2013F&, lngResult)
+				lngRetVal = RegOpenKeyEx(hkey, keyPath, 0&, &H20119&, lngResult)
 				If lngRetVal = 0 Then
 				    '정상
 				Else
@@ -306,25 +310,25 @@ READ_VALUE:
 		Try
 			Select Case hkey
 				Case HKEY_CLASSES_ROOT
-					regKey = Registry.ClassesRoot.OpenSubKey(keyPath)
+					regKey = Registry.ClassesRoot.OpenSubKey(keyPath, True)
 
 				Case HKEY_CURRENT_CONFIG
-					regKey = Registry.CurrentConfig.OpenSubKey(keyPath)
+					regKey = Registry.CurrentConfig.OpenSubKey(keyPath, True)
 
 				Case HKEY_CURRENT_USER
-					regKey = Registry.CurrentUser.OpenSubKey(keyPath)
+					regKey = Registry.CurrentUser.OpenSubKey(keyPath, True)
 
 				Case HKEY_DYN_DATA
-					regKey = Registry.DynData.OpenSubKey(keyPath)
+					regKey = Registry.DynData.OpenSubKey(keyPath, True)
 
 				Case HKEY_LOCAL_MACHINE
-					regKey = Registry.LocalMachine.OpenSubKey(keyPath)
+					regKey = Registry.LocalMachine.OpenSubKey(keyPath, True)
 
 				Case HKEY_PERFORMANCE_DATA
-					regKey = Registry.PerformanceData.OpenSubKey(keyPath)
+					regKey = Registry.PerformanceData.OpenSubKey(keyPath, True)
 
 				Case HKEY_USERS
-					regKey = Registry.Users.OpenSubKey(keyPath)
+					regKey = Registry.Users.OpenSubKey(keyPath, True)
 			End Select
 			regKey.DeleteValue(key)
 			Return True
@@ -415,11 +419,11 @@ READ_VALUE:
 		lngDataBufferSize = 1000
 
 		'증권서버에서도 정상적으로 동작가능하도록 변경
-		lngResults = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strKey, 0&, &H2023F&, hSubKey_Enum)
+		lngResults = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strKey, 0&, &H20219&, hSubKey_Enum)
 		If lngResults = 0 Then
 			'정상
 		Else
-			lngResults = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strKey, 0&, &H2013F&, hSubKey_Enum)
+			lngResults = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strKey, 0&, &H20119&, hSubKey_Enum)
 			If lngResults = 0 Then
 				'정상
 			Else
@@ -445,6 +449,7 @@ READ_VALUE:
 			End If
 			i = i + 1
 		Loop
+		RegCloseKey(hSubKey_Enum)
         gGetAllUserName = str_UserName
 	End Function
 

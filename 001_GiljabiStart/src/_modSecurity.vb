@@ -91,7 +91,7 @@ ERR_IN_DEC:
 
     Public Function xmlFile_decrypt(ByVal filepath As String, ByVal savePath As String, ByVal overwrite As Boolean) As Integer
         If System.IO.File.Exists(filepath) Then
-            System.IO.File.Copy(filepath, savePath)
+            System.IO.File.Copy(filepath, savePath, overwrite)
             Dim fi As New System.IO.FileInfo(savePath)
             fi.Decrypt()
         End If

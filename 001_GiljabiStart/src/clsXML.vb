@@ -24,10 +24,12 @@ Class clsXML
 				Case clsXML.DocInfoConst.diSTANDALONE : strInfo = "standalone"
 			End Select
 			
-			Dim docNode As XmlNode
+			Dim docNode As XmlDeclaration
 			'°Á ú¬´ÉÛ¶ é©¡¤
-			docNode = xDoc.ChildNodes(0).Attributes.GetNamedItem(strInfo)
-			XMLDocumentInfo = docNode.Value
+			' The declaration's version, encoding and standalone; "" when there is no declaration.
+			docNode = TryCast(xDoc.FirstChild, XmlDeclaration)
+			If docNode Is Nothing Then Return ""
+			XMLDocumentInfo = CallByName(docNode, strInfo, CallType.Get)
 			docNode = Nothing
 		End Get
 	End Property
@@ -84,6 +86,8 @@ ERROR_READNODE:
 		Dim xNode As XmlNode
 		' The query runs from the root element, so relative paths start below it.
 		xNode = xDoc.DocumentElement.SelectSingleNode(strQuery)
+		' As in ReadNode, a query that matches nothing returns "".
+		If xNode Is Nothing Then Return ""
 		' ç­ÀÀùêÀÇ ³ëµåó´¸£ XML çâø­û³û¤ Áúî³å´´¢ç¢ç âÛÇÕ´Ï´Ù.
            ReadNodeXML = xNode.OuterXml
 		xNode = Nothing

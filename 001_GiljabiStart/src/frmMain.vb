@@ -146,11 +146,9 @@ Friend Class frmMain
         Call Run_Again()
 
         Exit Sub
+' A failed step is skipped, so the tray icon and the check still come.
 ErrorHandler:
-        Err.Clear()
-
-
-        Exit Sub
+        Resume Next
 
     End Sub
     Sub Run_Again()
@@ -251,11 +249,6 @@ ErrorHandler:
         Call Down_ListFile_Item_Delete()
 
         System.Windows.Forms.Application.DoEvents()
-
-        ' Error trapping is off from here on. A failure in the remaining steps goes to the caller
-        ' and skips the bStart and bReStart resets in ErrorHandler below. Timer_FStart_Tick and
-        ' tmrTimeCheck_Tick trap it; the double-click handler does not.
-        On Error GoTo 0
 
         If i_Connect = True Then
             Call Get_Update_Info()
@@ -383,10 +376,13 @@ ErrorHandler:
         bReStart = False
 
         Exit Sub
-' Resets the flags so a later double-click or timer run is not blocked by bReStart.
+' Resets the flags so a later double-click or timer run is not blocked by bReStart, and re-arms
+' the 24-hour check as the offline path does.
 ErrorHandler:
         bStart = True
         bReStart = False
+        User_System_Time = GetTickCount()
+        tmrTimeCheck.Enabled = True
 
         Err.Clear()
         Exit Sub
@@ -431,8 +427,8 @@ ErrorHandler:
 
         For Each n_Node In n_Node_List
             ' An item without an id attribute throws here and nothing is saved, since Save runs
-            ' only after the loop. Timer_FStart_Tick's handler then skips the menu, icon and
-            ' Run_Again steps.
+            ' only after the loop. Timer_FStart_Tick's handler then goes on with the menu, icon
+            ' and Run_Again steps.
             Xml_Node_value = n_Node.Attributes.GetNamedItem("id").InnerText
 
             ' Items with an empty id are left untouched. For the rest, downselect and setupselect
@@ -605,7 +601,7 @@ ErrorHandler:
     End Sub
     ''' <summary>
     ''' Fires 24 hours after being enabled. It disables itself before Run_Again, which re-enables it
-    ''' only on some paths. Errors escaping Run_Again after its handler is switched off also land in
+    ''' only on some paths or when a step fails. An error in this handler's own steps lands in
     ''' ErrorHandler, which runs kill_exe.exe for this program.
     ''' </summary>
     Sub tmrTimeCheck_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrTimeCheck.Tick

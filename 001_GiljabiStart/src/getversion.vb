@@ -194,8 +194,8 @@ End_FUN:
                     End If
                 End If
 
-                ' i only advances for items that have a DETECT node. When some are missing, the
-                ' slots from i up to HWKey_Count stay unset while loops still visit them.
+                ' i only advances for items that have a DETECT node; HWKey_Count is set from it
+                ' after the loop, so the loops visit the filled slots only.
                 i = i + 1
             End If
             ' DoEvents keeps the form responsive during the scan. The 10 ms sleep adds up per
@@ -203,6 +203,7 @@ End_FUN:
             System.Windows.Forms.Application.DoEvents()
             System.Threading.Thread.Sleep(10)
         Next xNode
+        HWKey_Count = i - 1
 
         System.Windows.Forms.Application.DoEvents()
         Xdoc = Nothing
@@ -215,10 +216,10 @@ End_FUN:
         drv_ver = Nothing
         drv_date = Nothing
         Exit Sub
-' If driver.xml is missing or malformed, the error is cleared and nothing is reset. HWKey_Count is
-' only zeroed after a successful load, so the previous arrays and count stay in use.
+' If driver.xml is missing or malformed, the error is cleared and no device is listed.
 Err_File_Load:
         Err.Clear()
+        HWKey_Count = -1
     End Sub
 
     Public Sub UP_ListFile_NotDetect_Item_Delete()
@@ -247,9 +248,10 @@ Err_File_Load:
         Xdoc.Load(Inst_Path_V_User & "up_list_1.xml")
         store_sizeAttr = Xdoc.DocumentElement
         store_list = Xdoc.SelectNodes("//item")
-        For Each xNode In store_list
+        For Each xNode In store_list.Cast(Of XmlNode)().ToList()
             item_node = xNode
             det_check = False
+            up_det = "" : up_setup = "" : up_run = "" : up_id_str = ""
             up_det = item_node.Attributes.GetNamedItem("detect").InnerText
             up_setup = item_node.Attributes.GetNamedItem("setup").InnerText
             up_run = item_node.Attributes.GetNamedItem("runsetup").InnerText
@@ -671,15 +673,15 @@ Err_File_Load:
                         Select Case parStr
                             Case "re"
                                 ' giArr(1) and the value read from the registry are compared as
-                                ' strings, not numbers, so "9" > "10" is true here.
-                                If Trim(giArr(1)) > gcmp Then
+                                ' versions, part by part.
+                                If g_Check_VerString(Trim(giArr(1)), gcmp) > 0 Then
                                     drv_checked = True
                                 End If
                             Case "del"
-                                If Trim(giArr(1)) < gcmp Then
+                                If g_Check_VerString(Trim(giArr(1)), gcmp) < 0 Then
                                     drv_checked = True
                                 End If
-                                If Trim(giArr(1)) = gcmp Then
+                                If g_Check_VerString(Trim(giArr(1)), gcmp) = 0 Then
                                     If up_patch = "0" Then
                                         drv_checked = True
                                     End If

@@ -91,9 +91,11 @@ Module modBackgroundwork
             Try
                 If backgroundWorker.CancellationPending = True Or bCancel = True Then
                     e.Cancel = True
+                    cpuPerformanceTotal.Dispose() : cpuPerformanceGiljabi.Dispose()
                     Exit Sub
                 End If
             Catch ex As Exception
+                cpuPerformanceTotal.Dispose() : cpuPerformanceGiljabi.Dispose()
                 Exit Sub
             End Try
 

@@ -236,6 +236,8 @@ L:
             If bDone = True Then GoTo L2
             response.Close()
         Catch
+            ' Without the length a partial file cannot be judged, so it is left as it is.
+            Throw
         End Try
 
         g_Set_Ini("down", sUserName & "_state", Timer, Directory.GetDirectoryRoot(Directory.GetCurrentDirectory) + "lg_swupdate\update\down.ini")
@@ -720,6 +722,8 @@ L2:
         Exit Function
 L:
         User_Download_ErrStr = Err.Description
+        DownLoad_HTTP = False
+        If response IsNot Nothing Then response.Close()
 
         FileClose(intT)
         Application.DoEvents()

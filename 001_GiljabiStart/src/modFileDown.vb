@@ -236,6 +236,7 @@ Module modFileDown
                 ' Line i of Title_List belongs to List1 index i, because Txt_List_Str_Set writes
                 ' one title per line in that same order.
                 User_TxtBox_SetColor(i)
+                User_Download_OK_Check = False
                 If Web_Download_PreCheck(tmpID) Then
                     User_Process_Current = "downloading"
                     bmnuRefresh = True
@@ -807,7 +808,7 @@ RETRY_DOWN:
                         ' Before retrying, the length of the partly written local file is taken
                         ' off User_FileDown_CurSize. This keeps the bytes already on disk out of
                         ' the running total when the download starts again.
-                        File_Local_Size = FileLen(Local_name)
+                        File_Local_Size = If(g_Exist_File(Local_name), FileLen(Local_name), 0)
                         User_FileDown_CurSize = User_FileDown_CurSize - File_Local_Size
                         GoTo RETRY_DOWN
 

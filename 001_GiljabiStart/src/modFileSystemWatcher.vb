@@ -56,7 +56,7 @@ Module modFileSystemWatcher
                     newProc.WaitForExit()
                     If newProc.ExitCode = 0 Then
                         newProc.StartInfo.FileName = Environment.SystemDirectory & "\icacls.exe"
-                        newProc.StartInfo.Arguments = """" & mFile(i) & """ /grant everyone:f"
+                        newProc.StartInfo.Arguments = """" & mFile(i) & """ /grant """ & sUserName & ":f"""
                         newProc.Start()
                         newProc.WaitForExit()
                     End If
@@ -79,7 +79,7 @@ Module modFileSystemWatcher
             newProc.WaitForExit()
             If newProc.ExitCode = 0 Then
                 newProc.StartInfo.FileName = Environment.SystemDirectory & "\icacls.exe"
-                newProc.StartInfo.Arguments = """" & sFileName & """ /grant everyone:f"
+                newProc.StartInfo.Arguments = """" & sFileName & """ /grant """ & sUserName & ":f"""
                 newProc.Start()
                 newProc.WaitForExit()
             End If
@@ -103,7 +103,7 @@ Module modFileSystemWatcher
                     newProc.WaitForExit()
                     If newProc.ExitCode = 0 Then
                         newProc.StartInfo.FileName = Environment.SystemDirectory & "\icacls.exe"
-                        newProc.StartInfo.Arguments = """" & mFile(i) & """ /grant everyone:f"
+                        newProc.StartInfo.Arguments = """" & mFile(i) & """ /grant """ & sUserName & ":f"""
                         newProc.Start()
                         newProc.WaitForExit()
                     End If

@@ -308,11 +308,11 @@ Module modLcidCp
 	Public Const SORT_GEORGIAN_TRADITIONAL As Short = &H0S
 	Public Const SORT_GEORGIAN_MODERN As Short = &H1S
 
-	Public Const LANG_SYSTEM_DEFAULT As Short = &H28S
-	Public Const LANG_USER_DEFAULT As Short = &H14S
+	Public Const LANG_SYSTEM_DEFAULT As Short = &H800S
+	Public Const LANG_USER_DEFAULT As Short = &H400S
 
-	Public Const LOCALE_SYSTEM_DEFAULT As Short = &H28S
-	Public Const LOCALE_USER_DEFAULT As Short = &H14S
+	Public Const LOCALE_SYSTEM_DEFAULT As Short = &H800S
+	Public Const LOCALE_USER_DEFAULT As Short = &H400S
 
 	Public Const LOCALE_NEUTRAL As Short = &H0S
 
@@ -560,7 +560,10 @@ Module modLcidCp
 				Case LidVietnamese
 					ret = VIETNAMESE_CHARSET
 
-				Case -1S, LidNoProof
+				Case LidThai
+					ret = THAI_CHARSET
+
+				Case LangIdFromLcid(LidUnknown), LidNoProof
 					ret = DEFAULT_CHARSET
 
 			End Select

@@ -139,6 +139,7 @@ LiveErr:
         Exit Function
 modVerErr:
         chkModuleVer = True
+        FileClose(1)
         Err.Clear()
     End Function
 

@@ -24,8 +24,8 @@ Module modRegistryAPI
                        Or KEY_QUERY_VALUE _
                        Or KEY_ENUMERATE_SUB_KEYS _
                        Or STANDARD_RIGHTS_READ)
-  Public Const KEY_READ6432 As Long = 131647
-  Public Const KEY_READ6464 As Long = 131391
+  Public Const KEY_READ6432 As Long = 131609
+  Public Const KEY_READ6464 As Long = 131353
   Public Const KEY_WOW64_64KEY = &H100        '// 64비트 버전의 키를 강제로 열도록
   Public Const KEY_WOW64_32KEY = &H200        '// 32비트 버전의 키를 강제로 열도록
   Public Const KEY_ALL_ACCESS = &H2003F
@@ -36,12 +36,12 @@ Module modRegistryAPI
 
   Private Declare Function RegQueryValueExDword Lib "advapi32.dll" Alias "RegQueryValueExA" (ByVal hKey As Integer, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As Integer, ByRef lpData As Integer, ByRef lpcbData As Integer) As Integer
 
-  Public Declare Function RegOpenKey Lib "advapi32.dll" Alias "RegOpenKeyA" (ByVal hKey As Long, ByVal lpSubKey As String, ByVal phkResult As Long) As Long
+  Public Declare Function RegOpenKey Lib "advapi32.dll" Alias "RegOpenKeyA" (ByVal hKey As Integer, ByVal lpSubKey As String, ByRef phkResult As Integer) As Integer
 
   Public Declare Function OSRegEnumKey Lib "advapi32" Alias "RegEnumKeyA" (ByVal hKey As Integer, ByVal iSubKey As Integer, ByVal lpszName As String, ByVal cchName As Integer) As Integer
 
 
-  Public Declare Function RegCloseKey Lib "advapi32.dll" (ByVal hKey As Long) As Long
+  Public Declare Function RegCloseKey Lib "advapi32.dll" (ByVal hKey As Integer) As Integer
 
   ''' <summary>
   ''' Returns the value's text, or "" when the key or value cannot be opened or read. Paths
@@ -69,9 +69,10 @@ Module modRegistryAPI
       If lRegResult = 0 Then
         ' This query only decides whether the value is readable from this key. lDataBufSize is
         ' passed ByRef and its result sizes the buffer at GETVallue.
-        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
 
         If lResult = 0 Then GoTo GETVallue
+        RegCloseKey(keyhand)
       Else
         GoTo RegResult4
       End If
@@ -80,18 +81,19 @@ Module modRegistryAPI
 RegResult4:
     lRegResult = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6432, keyhand)
     If lRegResult = 0 Then
-      lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+      lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
       'lResult now has the length of the string
     End If
 
     ' The second view is tried when either the open or the query failed in the first. If it also
     ' fails, the function exits with "".
     If lRegResult <> 0 Or lResult <> 0 Then
+      If lRegResult = 0 Then RegCloseKey(keyhand)
       lRegResult = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6464, keyhand)
       If lRegResult = 0 Then
-        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
         'lResult now has the length of the string
-        If lResult <> 0 Then GoTo RegResult9
+        If lResult <> 0 Then RegCloseKey(keyhand) : GoTo RegResult9
       Else
         GoTo RegResult9
       End If
@@ -137,9 +139,10 @@ RegResult9:
       'try more
       lRegResult = RegOpenKey(hKey, strPath, keyhand)
       If lRegResult = 0 Then
-        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
 
         If lResult = 0 Then GoTo GETVallue
+        RegCloseKey(keyhand)
       Else
         GoTo RegResult4
       End If
@@ -148,16 +151,17 @@ RegResult9:
 RegResult4:
     lRegResult = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6432, keyhand)
     If lRegResult = 0 Then
-      lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+      lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
       'lResult now has the length of the string
     End If
 
     If lRegResult <> 0 Or lResult <> 0 Then
+      If lRegResult = 0 Then RegCloseKey(keyhand)
       lRegResult = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6464, keyhand)
       If lRegResult = 0 Then
-        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
         'lResult now has the length of the string
-        If lResult <> 0 Then GoTo RegResult9
+        If lResult <> 0 Then RegCloseKey(keyhand) : GoTo RegResult9
       Else
         GoTo RegResult9
       End If
@@ -238,8 +242,9 @@ RegResult9:
       'try more
       lRegResult = RegOpenKey(hKey, strPath, keyhand)
       If lRegResult = 0 Then
-        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
         If lResult = 0 Then GoTo GETVallue
+        RegCloseKey(keyhand)
       Else
         GoTo RegResult2
       End If
@@ -248,16 +253,17 @@ RegResult9:
 RegResult2:
     lRegResult = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6432, keyhand)
     If lRegResult = 0 Then
-      lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+      lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
       'lResult now has the length of the string
     End If
 
     If lRegResult <> 0 Or lResult <> 0 Then
+      If lRegResult = 0 Then RegCloseKey(keyhand)
       lRegResult = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6464, keyhand)
       If lRegResult = 0 Then
-        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, 0, lDataBufSize)
+        lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
         'lResult now has the length of the string
-        If lResult <> 0 Then GoTo RegResult9
+        If lResult <> 0 Then RegCloseKey(keyhand) : GoTo RegResult9
       Else
         GoTo RegResult9
       End If
@@ -293,9 +299,10 @@ RegResult9:
       'try more
       lngResult = RegOpenKey(hKey, strPath, keyhand)
       If lngResult = 0 Then
-        myregres = RegQueryValueEx(keyhand, strValueName, 0, datatype, 0, lDataBufSize)
+        myregres = RegQueryValueEx(keyhand, strValueName, 0, datatype, Space(lDataBufSize), lDataBufSize)
 
         If myregres = 0 Then GoTo GETVallue
+        RegCloseKey(keyhand)
       Else
         GoTo RegResult3
       End If
@@ -304,16 +311,17 @@ RegResult9:
 RegResult3:
     lngResult = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6432, keyhand)
     If lngResult = 0 Then
-      myregres = RegQueryValueEx(keyhand, strValueName, 0, datatype, 0, lDataBufSize)
+      myregres = RegQueryValueEx(keyhand, strValueName, 0, datatype, Space(lDataBufSize), lDataBufSize)
       'lResult now has the length of the string
     End If
 
     If lngResult <> 0 Or myregres <> 0 Then
+      If lngResult = 0 Then RegCloseKey(keyhand)
       lngResult = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6464, keyhand)
       If lngResult = 0 Then
-        myregres = RegQueryValueEx(keyhand, strValueName, 0, datatype, 0, lDataBufSize)
+        myregres = RegQueryValueEx(keyhand, strValueName, 0, datatype, Space(lDataBufSize), lDataBufSize)
         'lResult now has the length of the string
-        If myregres <> 0 Then GoTo RegResult7
+        If myregres <> 0 Then RegCloseKey(keyhand) : GoTo RegResult7
       Else
         GoTo RegResult7
       End If

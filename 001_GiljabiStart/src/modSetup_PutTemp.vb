@@ -87,7 +87,8 @@ Module modSetup_PutTemp
         Dim strExcepID As String
         ' Any statement that fails, such as reading a missing node or attribute, is skipped and
         ' execution continues with the next one. A field whose read fails therefore takes the
-        ' value CdRKey held from the previous step.
+        ' value CdRKey held from the previous step; the package's EXISTS, LOCATION, NAME and
+        ' detect string start empty, and a package without a detect string is not recorded.
         On Error Resume Next
         XmlPRCD_List = Nothing
         ' No external resources such as a DTD are resolved while loading.
@@ -112,6 +113,7 @@ Module modSetup_PutTemp
             ' its enumerator when the loop started. The outer pass still walks every list element.
             XmlPRCD_List = XmlCurrnet.SelectNodes(".//SETUP_SW")
             For Each XmlPRCD In XmlPRCD_List
+                Get_setup_result = "" : strExcepID = "" : setupName = "" : StrDetects = ""
                 SetupPath = XmlPRCD.InnerText
                 tmep_node = XmlPRCD.ParentNode
                 devLangNode = tmep_node.SelectSingleNode(".//OS/SETUP")
@@ -158,7 +160,7 @@ Module modSetup_PutTemp
                     ' same class for this detect string. Check_Temp_List has already stopped the
                     ' scan if the list has no named entry.
                     CheckData = Check_Detect_Put_Temp(StrDetects, Up_Class_Add)
-                    If CheckData = False Then
+                    If CheckData = False Or StrDetects = "" Then
                         GoTo Check_Detect_END
                     End If
 
@@ -624,7 +626,7 @@ LoadError:
                 '--------------lang
 
                 If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_type").InnerText)) = Trim(UCase("W")) Then
-                    If InStr(1, UCase(Xml_user_list.InnerXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
+                    If InStr(1, UCase(Xml_user_list.OuterXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
                         If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_devlang").InnerText)) = Trim(UCase("1")) Then
                             Setuplang = User_Def_Lang_ID
                         Else
@@ -634,7 +636,7 @@ LoadError:
                         Setuplang = User_Def_Lang_ID
                     End If
                 Else
-                    If InStr(1, UCase(Xml_user_list.InnerXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
+                    If InStr(1, UCase(Xml_user_list.OuterXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
                         If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_devlang").InnerText)) = Trim(UCase("1")) Then
                             Setuplang = User_Def_Lang_ID
                         Else
@@ -717,7 +719,7 @@ LoadError:
                 strDriver_type = Trim(Xml_user_list.Attributes.GetNamedItem("up_type").InnerText)
                 '--------------lang
                 If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_type").InnerText)) = Trim(UCase("W")) Then
-                    If InStr(1, UCase(Xml_user_list.InnerXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
+                    If InStr(1, UCase(Xml_user_list.OuterXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
                         If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_devlang").InnerText)) = Trim(UCase("1")) Then
                             Setuplang = User_Def_Lang_ID
                         Else
@@ -727,7 +729,7 @@ LoadError:
                         Setuplang = User_Def_Lang_ID
                     End If
                 Else
-                    If InStr(1, UCase(Xml_user_list.InnerXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
+                    If InStr(1, UCase(Xml_user_list.OuterXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
                         If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_devlang").InnerText)) = Trim(UCase("1")) Then
                             Setuplang = User_Def_Lang_ID
                         Else
@@ -813,7 +815,7 @@ LoadError:
         For Each Xml_user_list In Xml_list_tmp
             strarr_buf = Xml_user_list.Attributes.GetNamedItem("up_typevds").InnerText
             If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_type").InnerText)) = Trim(UCase("W")) Then
-                If InStr(1, UCase(Xml_user_list.InnerXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
+                If InStr(1, UCase(Xml_user_list.OuterXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
                     If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_devlang").InnerText)) = Trim(UCase("1")) Then
                         Setuplang = User_Def_Lang_ID
                     Else
@@ -823,7 +825,7 @@ LoadError:
                     Setuplang = User_Def_Lang_ID
                 End If
             Else
-                If InStr(1, UCase(Xml_user_list.InnerXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
+                If InStr(1, UCase(Xml_user_list.OuterXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
                     If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_devlang").InnerText)) = Trim(UCase("1")) Then
                         Setuplang = User_Def_Lang_ID
                     Else
@@ -905,7 +907,7 @@ LoadError:
         For Each Xml_user_list In Xml_list_tmp
             strarr_buf = Xml_user_list.Attributes.GetNamedItem("up_typevds").InnerText
             If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_type").InnerText)) = Trim(UCase("W")) Then
-                If InStr(1, UCase(Xml_user_list.InnerXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
+                If InStr(1, UCase(Xml_user_list.OuterXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
                     If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_devlang").InnerText)) = Trim(UCase("1")) Then
                         Setuplang = User_Def_Lang_ID
                     Else
@@ -915,7 +917,7 @@ LoadError:
                     Setuplang = User_Def_Lang_ID
                 End If
             Else
-                If InStr(1, UCase(Xml_user_list.InnerXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
+                If InStr(1, UCase(Xml_user_list.OuterXml), UCase("up_devlang="), CompareMethod.Binary) > 0 Then
                     If Trim(UCase(Xml_user_list.Attributes.GetNamedItem("up_devlang").InnerText)) = Trim(UCase("1")) Then
                         Setuplang = User_Def_Lang_ID
                     Else

@@ -128,6 +128,7 @@ Module modTrans
             NovS = NovS + 1
             NovR = wiSize - 6
         End While
+        myB.Dispose()
 
         ' On success the window takes ownership of CurRgn, so it must not be deleted afterwards.
         ' True makes the window repaint with the new shape.

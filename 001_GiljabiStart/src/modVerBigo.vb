@@ -254,7 +254,8 @@ ErrExit:
                         End Select
                         ' A single field with no commas, such as "%windir%\x.dll", matches no
                         ' token above. Here %windir% inside it is replaced, and the whole
-                        ' upper-cased field becomes the path.
+                        ' upper-cased field becomes the path. It has no required value, so it
+                        ' never counts as newer.
                         If InStr(UCase(Trim(Install_value(0))), UCase("%windir%"), CompareMethod.Text) > 0 And UBound(Install_value) = 0 Then
                             vds_Get_Date = Replace(UCase(Install_value(0)), UCase("%windir%"), Trim(g_Get_WindowsDir()))
                         End If
@@ -280,7 +281,7 @@ ErrExit:
                         ' Every not-found case above sets "0", which maps to not installed.
                         If vds_detects = "0" Then
                             str_Ret = "0"
-                        ElseIf g_Check_VerString(Install_value(2), vds_detects) > 0 Then
+                        ElseIf UBound(Install_value) > 1 AndAlso g_Check_VerString(Install_value(2), vds_detects) > 0 Then
                             str_Ret = "1"
                         End If
 
@@ -406,7 +407,7 @@ ErrExit:
 
                         If vds_detects = "0" Then
                             str_Ret = "0"
-                        ElseIf g_Check_VerString(Install_value(2), vds_detects) > 0 Then
+                        ElseIf UBound(Install_value) > 1 AndAlso g_Check_VerString(Install_value(2), vds_detects) > 0 Then
                             str_Ret = "1"
                         End If
 

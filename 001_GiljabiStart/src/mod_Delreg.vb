@@ -36,7 +36,7 @@ KeepClosing:
         Dim tmp As Object
         tmpstr = Space(128)
         tmp = g_read_Ini(sec_1, sec_2, Inst_Path & "hwfind.ini")
-        result = Left(tmpstr, tmp)
+        result = Left(tmp, Len(tmpstr))
         get_App_ini = result
     End Function
 

@@ -17,7 +17,8 @@ Module mod_List_Del
         xmlDoc.Load(Inst_Path_V_User & "up_list_1.xml")
 
         mainCommand = xmlDoc.DocumentElement
-        Commands = xmlDoc.SelectNodes("//item")
+        ' A copy of the list, so removing an item does not end the walk.
+        Commands = xmlDoc.SelectNodes("//item").Cast(Of Xml.XmlNode)().ToList()
 
         For Each xmlNode_down_tmp In Commands
             ' Cleared per item so a value left by the previous item does not remove this one.

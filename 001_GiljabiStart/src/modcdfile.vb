@@ -271,6 +271,7 @@ Module modcdfile
                                  String_tmp = Split(Tmp_User_CD_Install_str, ",")
                                  User_CD_Install_str = String_tmp(0)
                                  parDetectListsingle = Split(Tmp_User_CD_Install_str, ",")
+                                 User_CD_Install_value = ""
                                  For parDetectcntSt = 1 To UBound(parDetectListsingle)
                                     If User_CD_Install_value = "" Then
                                        User_CD_Install_value = String_tmp(parDetectcntSt)
@@ -333,10 +334,9 @@ Module modcdfile
                                        ' Next skips, leaving that field's earlier value.
                                        User_CD_SetupExcep = xmlNod_os.Attributes.GetNamedItem("FIND").Value
                                        User_CD_SetupSilent = xmlNod_os.Attributes.GetNamedItem("SILENT").Value
-                                       ' Get_SendPar_Silent "1" selects SILENT_UPPAR, and an empty
-                                       ' SILENT_UPPAR falls back to SILENT_PAR. The fallback only
-                                       ' sees an empty value, so SILENT_UPPAR has to exist as an
-                                       ' attribute even when blank.
+                                       ' Get_SendPar_Silent "1" selects SILENT_UPPAR, and an empty or
+                                       ' missing SILENT_UPPAR falls back to SILENT_PAR.
+                                       User_CD_SetupSilent_Par = ""
                                        If Get_SendPar_Silent = "1" Then
                                           User_CD_SetupSilent_Par = xmlNod_os.Attributes.GetNamedItem("SILENT_UPPAR").Value
                                        Else
@@ -896,7 +896,7 @@ tmp_exit:
          tmp_Tar_1 = Split(ver_Tar, ".")
 
          If UBound(tmp_Src_1) >= 2 And UBound(tmp_Tar_1) >= 2 Then
-            For j = 0 To 2 - 1
+            For j = 0 To Math.Min(UBound(tmp_Src_1), UBound(tmp_Tar_1)) - 1
                Src_ver_value = tmp_ser_Src_1(j)
                Tar_ver_value = tmp_ser_Tar_1(j)
 

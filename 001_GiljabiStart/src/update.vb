@@ -9,8 +9,8 @@ Module update
     Public BE_List_Detect As Boolean
     Public Exist_Attr_Class As Boolean
     Private Declare Function ExtractFiles Lib "advpack.dll" (ByVal pszCabName As String, ByVal pszExpandDir As String, _
-            ByVal dwFlags As Long, ByVal pszFileList As String, _
-            ByVal lpReserved As Long, ByVal dwReserved As Long) As Long
+            ByVal dwFlags As Integer, ByVal pszFileList As String, _
+            ByVal lpReserved As IntPtr, ByVal dwReserved As Integer) As Integer
 
     Public Sub Get_Update_Info()
 
@@ -53,9 +53,6 @@ Module update
         End If
 
         Down_err = DownLoad_HTTP(this_strSrcFullPath, Inst_Path_V_User & User_Giljabi_Model & ".cab")
-
-        Do Until Down_err
-        Loop
 
         If Err.Description = "" Then
             If g_Exist_File(Temp_up_CabName) Then
@@ -114,8 +111,6 @@ Module update
 
                 Down_err = DownLoad_HTTP(this_strSrcFullPath, Inst_Path_V_User & User_Giljabi_Model & "_1.cab")
 
-                Do Until Down_err
-                Loop
                 ChDrive(Left(Inst_Path, 2))
                 System.Windows.Forms.Application.DoEvents()
                 ChDir(Inst_Path)
@@ -202,7 +197,8 @@ Module update
 
         XmlRoot = XmlDoc.DocumentElement
 
-        xmlNodeList = XmlDoc.SelectNodes("//user_update")
+        ' A copy of the list, so removing an entry does not end the walk.
+        xmlNodeList = XmlDoc.SelectNodes("//user_update").Cast(Of System.Xml.XmlNode)().ToList()
 
         For Each xmlNode In xmlNodeList
 
@@ -1883,6 +1879,7 @@ new_try_next:
                             reg_Bigo_Program = User_down_Nodes.Attributes.GetNamedItem("up_install_str").Value
                         Else
                             down_allBigo_check = True
+                            GoTo new_try_or_next
                         End If
                         before_Sub_SP = Split(before_NewCheck_SP(i), "^!^")
                         If New_AddBoforeCheck(Trim(beforeBigo_Check(i)), up_listid, this_Type, this_VdsId, before_Sub_SP(0), before_Sub_SP(1), this_before_value, reg_Bigo_Program) = True Then
@@ -1890,6 +1887,7 @@ new_try_next:
                         Else
                             down_allBigo_check = False
                         End If
+new_try_or_next:
                     Else
                         If Be_All_Check(up_listid, this_Type, this_VdsId, beforeBigo_Check(i), before_NewCheck_SP(i), this_before_value, "") = True Then
                             down_allBigo_check = True

@@ -5,7 +5,7 @@ Imports System.IO
 Imports System.Threading
 Module mdMain
 
-    Private Declare Function ExtractFiles Lib "advpack.dll" (ByVal pszCabName As String, ByVal pszExpandDir As String, ByVal dwFlags As Long, ByVal pszFileList As String, ByVal lpReserved As Long, ByVal dwReserved As Long) As Long
+    Private Declare Function ExtractFiles Lib "advpack.dll" (ByVal pszCabName As String, ByVal pszExpandDir As String, ByVal dwFlags As Integer, ByVal pszFileList As String, ByVal lpReserved As IntPtr, ByVal dwReserved As Integer) As Integer
     Public Sub Main()
         Dim cmdline As String
         Dim splaa() As String
@@ -18,7 +18,7 @@ Module mdMain
             splaa = Split(cmdline, ",")
             ' Expects comma-separated arguments: folder, cabinet file name, target file name, all
             ' resolved inside the folder.
-            If UBound(splaa) > 0 Then
+            If UBound(splaa) > 1 Then
                 strFolder = splaa(0)
                 If Right(strFolder, 1) <> "\" Then
                     strFolder = strFolder & "\"
@@ -39,8 +39,7 @@ Module mdMain
                         Err.Clear()
                     End Try
                 End If
-                ' Extraction and rename failures are ignored so the cabinet below is still
-                ' deleted.
+                ' An extraction or rename failure keeps the cabinet and ends with exit code 1.
                 Try
                     ExtractFiles(strFolder & strOriginalname, strFolder, 0, "*.*", 0, 0)
                     System.Windows.Forms.Application.DoEvents()
@@ -51,6 +50,7 @@ Module mdMain
                     Next
                     Rename(strFolder & strNewfullfile, strFolder & strNewName)
                 Catch ex As Exception
+                    Environment.Exit(1)
                 End Try
                 If File.Exists(strFolder & strOriginalname) Then
                     Try

@@ -67,13 +67,13 @@ int RegOpenKeyExA(unsigned int hkey, const char *sub, int options, int sam, int 
     return open_key(hkey, sub, result);
 }
 
-long RegOpenKeyA(unsigned int hkey, const char *sub, int *result)
+int RegOpenKeyA(unsigned int hkey, const char *sub, int *result)
 {
     if (!result) return ERROR_INVALID_PARAMETER;
     return open_key(hkey, sub, result);
 }
 
-long RegCloseKey(unsigned int hkey)
+int RegCloseKey(unsigned int hkey)
 {
     if (hkey < FIRST_HANDLE || hkey >= FIRST_HANDLE + MAX_KEYS || !open_keys[hkey - FIRST_HANDLE])
         return ERROR_INVALID_HANDLE;

@@ -14,8 +14,8 @@ static void slashes(char *s)
         if (*s == '\\') *s = '/';
 }
 
-unsigned int ExtractFiles(const char *cab_name, const char *expand_dir, long flags,
-                          const char *file_list, long reserved, long dw_reserved)
+unsigned int ExtractFiles(const char *cab_name, const char *expand_dir, unsigned int flags,
+                          const char *file_list, void *reserved, unsigned int dw_reserved)
 {
     struct mscab_decompressor *cabd;
     struct mscabd_cabinet *cab;

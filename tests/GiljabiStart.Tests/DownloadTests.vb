@@ -97,6 +97,27 @@ Public Class DownloadTests
         Assert.Equal({"APP_S_1"}, Downloaded())
     End Sub
 
+    ' An item on CD is not fetched, and is not marked downloaded after the one before it was.
+    <Fact>
+    Public Sub CdItemIsNotMarkedDownloaded()
+        Dim doc As XDocument = XDocument.Load(List)
+        doc.Root.Elements("item").Single(Function(i) i.@id = "APP_S_1").@filesrc = "CD"
+        doc.Save(List)
+        modFileDown.File_Download_Check("3")
+        MyProject.Forms.frmMain.Timer3.Enabled = False
+        Assert.Equal({"VGA_D_1"}, Downloaded())
+    End Sub
+
+    ' A file the server does not have fails the download and leaves a partial file as it is.
+    <Fact>
+    Public Sub MissingServerFileFails()
+        Dim missing As String = modMain.site_TmpName & "/drvdata/missing.exe"
+        Assert.False(modDownloading.DownLoad_HTTP(missing, Target & "missing.exe"))
+        IO.File.WriteAllText(Target & "part.exe", "part")
+        Assert.ThrowsAny(Of Exception)(Sub() modDownloading.Download(missing, Target & "part.exe"))
+        Assert.Equal("part", IO.File.ReadAllText(Target & "part.exe"))
+    End Sub
+
     ' down.ini [command] cmd=cancel stops the transfer: nothing is marked downloaded.
     <Fact>
     Public Sub CancelCommandStopsTheTransfer()

@@ -34,4 +34,19 @@ Public Class UpdateCheckTests
         popup.ImgExit_Click(popup.ImgExit, EventArgs.Empty)
     End Sub
 
+    ' The check at start goes on past a list item it cannot read.
+    <Fact>
+    Public Sub StartCheckGoesOnPastABadListItem()
+        modFunc.g_Set_Ini_User("userinfo", "opt", "1")
+        Call (<root><item/></root>).Save(VUser & "up_list_1.xml")
+        Dim frm As frmMain = MyProject.Forms.frmMain
+        frm.Timer_FStart.Enabled = True
+        Do While frm.Timer_FStart.Enabled
+            Application.DoEvents()
+        Loop
+        Assert.Equal("VGA_D_1", XDocument.Load(VUser & "up_list_1.xml").Root.Element("item").@id)
+        MyProject.Forms.frmMSGShow.ImgExit_Click(MyProject.Forms.frmMSGShow.ImgExit, EventArgs.Empty)
+        frm.tmrTimeCheck.Enabled = False
+    End Sub
+
 End Class

@@ -67,6 +67,109 @@ Public Class UpdateRuleTests
         Assert.Equal("0", update.Get_User_SWInstall_Status("X", "file", "find", "%windir%,\missing.ini"))
         Assert.Equal("1", update.Get_User_SWInstall_Status("X", "reg", "DeviceType", "PCI\VEN_8086&DEV_2A42"))
         Assert.Equal("0", update.Get_User_SWInstall_Status("X", "reg", "DeviceType", "PCI\VEN_1234&DEV_0001"))
+        ' a file check of one windir-based field has no required value
+        File.WriteAllText(InstallFixture.Folder & "/windows/CHECK.INI", "")
+        Assert.Equal("0", modVerBigo.UP_Get_User_SWInstall_Status("X", "file", "date", "%windir%\check.ini"))
+        Assert.Equal("0", modVerBigo.UP_Get_User_DRVInstall_Status("X", "", "file", "date", "%windir%\check.ini", "0"))
+    End Sub
+
+    ' The recheck of a set-up item compares registry versions part by number (Viewer is 3.1.0 here).
+    <Fact>
+    Public Sub RecheckComparesVersionsByNumber()
+        Dim e As XElement = Entry("V_S_1", "XP", "0009", "AB100", "D")
+        e.SetAttributeValue("up_install_str", "HKEY_LOCAL_MACHINE\SOFTWARE\Sample\Viewer\Version,10.0.0")
+        Call (<root><%= e %></root>).Save(VUser & "up_down_tmp.xml")
+        Assert.True(getversion.Get_Remove_SWRecheck("V_S_1", "re"))
+        Assert.False(getversion.Get_Remove_SWRecheck("V_S_1", "del"))
+    End Sub
+
+    ' The device list as pnp.exe left it: none when it is missing, and no match for a device
+    ' without DETECT.
+    <Fact>
+    Public Sub DeviceListIsTakenAsItIs()
+        Dim list As String = VUser & "driver.xml"
+        Try
+            File.Delete(list)
+            getversion.Get_User_All_DVS_id()
+            Assert.Equal("0", update.Get_User_SWInstall_Status("X", "reg", "DeviceType", "PCI\VEN_8086&DEV_2A42"))
+
+            Call (<DEVICES>
+                      <DEVICE><DETECT>PCI\VEN_8086&amp;DEV_2A42&amp;REV_07</DETECT><STATUS>0</STATUS></DEVICE>
+                      <DEVICE><VER>1.0</VER><STATUS>0</STATUS></DEVICE>
+                  </DEVICES>).Save(list)
+            getversion.Get_User_All_DVS_id()
+            Call (<root><item id="X_D_1" detect="USB\VID_9999&amp;PID_9999" setup="0" runsetup="0"
+                      exclude="0" download="0" downselect="0"/></root>).Save(VUser & "up_list_1.xml")
+            getversion.UP_ListFile_NotDetect_Item_Delete()
+            Assert.Empty(Ids("up_list_1.xml", "item", "id"))
+        Finally
+            File.Copy(InstallFixture.Top & "/stubs/install/v_user/driver.xml", list, True)
+            getversion.Get_User_All_DVS_id()
+        End Try
+    End Sub
+
+    ' An "or" condition part without a file marker counts as met, as in an "and" condition.
+    <Fact>
+    Public Sub OrConditionWithoutFileMarkerIsMet()
+        Dim e As XElement = Entry("C_S_1", "XP", "0009", "AB100", "D")
+        e.SetAttributeValue("up_before_con", "not||not")
+        e.SetAttributeValue("up_before_str", "a||b")
+        Call (<root><%= e %></root>).Save(VUser & "up_down_tmp.xml")
+        Assert.True(update.Before_Status_Check("C_S_1"))
+    End Sub
+
+    ' A listed entry with up_devlang="1" is in the system's default language.
+    <Fact>
+    Public Sub DevLangEntryMatchesTheDefaultLanguage()
+        Dim e As XElement = Entry("L_S_1", "XP", "0012", "AB100", "D")
+        e.SetAttributeValue("up_devlang", "1")
+        Call (<root><%= e %></root>).Save(VUser & "up_temp.xml")
+        Dim lang As String = modOS.User_Def_Lang_ID
+        modOS.User_Def_Lang_ID = "0012"
+        Try
+            Assert.True(modSetup_PutTemp.Check_Detect_Put_Temp("HKEY_LOCAL_MACHINE\SOFTWARE\Sample\L_S_1", "S"))
+        Finally
+            modOS.User_Def_Lang_ID = lang
+        End Try
+    End Sub
+
+    ' A local package without its OS/SETUP node is not recorded with the previous package's data.
+    <Fact>
+    Public Sub LocalPackageWithoutSetupIsNotRecorded()
+        Dim e As XElement = Entry("P_D_1", "XP", "0009", "AB100", "D")
+        e.SetAttributeValue("up_type", "D")
+        e.SetAttributeValue("up_typevds", "PCI\VEN_8086&DEV_2A42")
+        e.SetAttributeValue("up_typever", "1.0")
+        Call (<root><%= e %></root>).Save(VUser & "up_temp.xml")
+        Call (<DRIVER_LIST>
+                  <PKG1><NAME>Pack One</NAME><DETECTS><DETECT>PCI\VEN_8086&amp;DEV_2A42</DETECT></DETECTS>
+                      <OS><SETUP EXISTS="1" LOCATION="CD" FIND="0" SILENT="1" SILENT_PAR="/s" SILENT_UPPAR="">one\setup.exe</SETUP>
+                          <VER>2.0</VER><SETUP_TYPE>1</SETUP_TYPE><INSTALL_SW CONDITION="reg">DriverVersion,2.0</INSTALL_SW>
+                          <DEL_SW CONDITION="0">0</DEL_SW></OS><SETUP_SW>one</SETUP_SW></PKG1>
+                  <PKG2><NAME>Pack Two</NAME><DETECTS><DETECT>PCI\VEN_8086&amp;DEV_2A42</DETECT></DETECTS>
+                      <OS><VER>3.0</VER><INSTALL_SW CONDITION="reg">DriverVersion,3.0</INSTALL_SW>
+                          <DEL_SW CONDITION="0">0</DEL_SW></OS><SETUP_SW>two</SETUP_SW></PKG2>
+              </DRIVER_LIST>).Save(VUser & "driver_g.xml")
+        Try
+            modSetup_PutTemp.CD_Setup_Info_PutTemp()
+        Finally
+            File.Delete(VUser & "driver_g.xml")
+        End Try
+        Dim listed As String() = Ids("up_temp.xml", "user_update", "up_listid")
+        Assert.Contains("Pack One_D_PKG1", listed)
+        Assert.DoesNotContain("Pack Two_D_PKG2", listed)
+    End Sub
+
+    ' pnp.exe that cannot be started does not stop the check.
+    <Fact>
+    Public Sub PnpToolThatCannotStartIsPassedOver()
+        Dim pnp As String = InstallFixture.Folder & "/pnp.exe"
+        File.WriteAllText(pnp, "not a program")
+        Try
+            _modProcess.g_ShellWaitPnP(pnp, ProcessWindowStyle.Normal)
+        Finally
+            File.Delete(pnp)
+        End Try
     End Sub
 
     ' Classes the user excluded from alarms are listed with exclude="1".

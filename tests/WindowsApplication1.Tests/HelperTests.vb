@@ -33,6 +33,10 @@ Public Class HelperTests
             k.SetValue("LoggedOnUsername", ".\tester")
         End Using
         Try
+            ' each read gives its key handle back
+            For i As Integer = 1 To 300
+                modRegistryAPI.get_RegString(modProcess.HKEY_LOCAL_MACHINE, key, "LoggedOnUsername")
+            Next
             Assert.Equal("tester", modProcess.gGetUserName())
             Assert.Equal("", modRegistryAPI.get_RegString(modProcess.HKEY_LOCAL_MACHINE, key, "NoSuchValue"))
             Assert.Equal("", modRegistryAPI.get_RegString(modProcess.HKEY_LOCAL_MACHINE, key & "\nokey", "LoggedOnUsername"))

@@ -14,12 +14,13 @@ Public Class ExtracTests
         File.WriteAllText(Path.Combine(dir, "new.xml"), "old")
     End Sub
 
-    Private Sub RunExtrac(ByVal args As String)
+    Private Function RunExtrac(ByVal args As String) As Integer
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "extrac.exe")
         Using p As Process = Process.Start(exe, """" & args & """")
             p.WaitForExit()
+            Return p.ExitCode
         End Using
-    End Sub
+    End Function
 
     ' The job: the cab's xml replaces the target and the cab is removed.
     <Fact>
@@ -28,6 +29,14 @@ Public Class ExtracTests
         Assert.Equal("<root><item id=""1""/></root>", File.ReadAllText(Path.Combine(dir, "new.xml")))
         Assert.False(File.Exists(Path.Combine(dir, "data_1.cab")))
         Assert.False(File.Exists(Path.Combine(dir, "data.xml")))
+    End Sub
+
+    ' A cab that cannot be unpacked is kept and the failure is reported.
+    <Fact>
+    Public Sub FailedUnpackKeepsCab()
+        File.WriteAllText(Path.Combine(dir, "bad_1.cab"), "not a cab")
+        Assert.Equal(1, RunExtrac(dir & ",bad_1.cab,new.xml"))
+        Assert.True(File.Exists(Path.Combine(dir, "bad_1.cab")))
     End Sub
 
     <Fact>

@@ -112,6 +112,8 @@ Module modProcess
             Return lplhKey.GetValue(key)
         Catch ex As Exception
             Return ""
+        Finally
+            If lplhKey IsNot Nothing Then lplhKey.Close()
         End Try
     End Function
     ''' <summary>

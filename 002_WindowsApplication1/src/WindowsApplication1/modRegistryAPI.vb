@@ -70,13 +70,13 @@ Module modRegistryAPI
                                   ByVal lpData As String, _
                                   ByRef lpcbData As Integer) As Integer
 
-    Public Declare Function RegOpenKey Lib "advapi32.dll" Alias "RegOpenKeyA" (ByVal hKey As Long, ByVal lpSubKey As String, ByVal phkResult As Long) As Long
+    Public Declare Function RegOpenKey Lib "advapi32.dll" Alias "RegOpenKeyA" (ByVal hKey As Integer, ByVal lpSubKey As String, ByRef phkResult As Integer) As Integer
     Public Declare Function OSRegEnumKey Lib "advapi32" Alias "RegEnumKeyA" _
                       (ByVal hKey As Integer, _
                        ByVal iSubKey As Integer, _
                        ByVal lpszName As String, _
                        ByVal cchName As Integer) As Integer
-    Public Declare Function RegCloseKey Lib "advapi32.dll" (ByVal hKey As Long) As Long
+    Public Declare Function RegCloseKey Lib "advapi32.dll" (ByVal hKey As Integer) As Integer
 
     ''' <summary>
     ''' Reads a string value. The 32-bit view is tried first and the 64-bit view second, so a value
@@ -103,7 +103,7 @@ Module modRegistryAPI
             If success = ERROR_SUCCESS Then
                 ' Once open, query the data in the key
                 lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, lValueType, Space(lDataBufferSize), lDataBufferSize)
-                If lResult = ERROR_SUCCESS Then bFound = True
+                If lResult = ERROR_SUCCESS Then bFound = True Else RegCloseKey(hCurrentKey)
             End If
         End If
 
@@ -118,6 +118,7 @@ Module modRegistryAPI
             ' The 64-bit view is tried when either the open or the size query failed in the 32-bit
             ' view.
             If success <> ERROR_SUCCESS Or lResult <> ERROR_SUCCESS Then
+                If success = ERROR_SUCCESS Then RegCloseKey(hCurrentKey)
                 success = RegOpenKeyEx(hKey, strPath, 0, KEY_READ6464, hCurrentKey)
 
                 If success <> ERROR_SUCCESS Then
@@ -127,6 +128,7 @@ Module modRegistryAPI
                 ' Once open, query the data in the key
                 lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, lValueType, Space(lDataBufferSize), lDataBufferSize)
                 If lResult <> ERROR_SUCCESS Then
+                    RegCloseKey(hCurrentKey)
                     Return Ret
                 End If
             End If
@@ -138,6 +140,7 @@ Module modRegistryAPI
 
 
         lResult = RegQueryValueEx(hCurrentKey, strValue, 0&, 0, strBuffer, lDataBufferSize)
+        RegCloseKey(hCurrentKey)
 
         If lResult = ERROR_SUCCESS Then
             ' The reported size includes the NUL, so the text is cut at the first NUL.

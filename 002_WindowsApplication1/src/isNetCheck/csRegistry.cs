@@ -61,7 +61,7 @@ namespace isNetCheck
         IntPtr hKeyHand,
         int iSubKey,
         [MarshalAs(UnmanagedType.VBByRefStr)] ref String lpszName,
-        Int64 cchName);
+        int cchName);
 
         [DllImport("advapi32.dll", EntryPoint = "RegDeleteKeyA", SetLastError = true, CharSet = CharSet.Ansi, ExactSpelling = true,
         CallingConvention = CallingConvention.Winapi)]
@@ -134,7 +134,7 @@ namespace isNetCheck
 
         [DllImport("advapi32.dll", CharSet = CharSet.Unicode)]
         private static extern int RegEnumValue(IntPtr hkey, uint index,
-            [MarshalAs(UnmanagedType.LPWStr)] char[] lpValueName, ref uint lpcbValueName, IntPtr reserved,
+            [Out] char[] lpValueName, ref uint lpcbValueName, IntPtr reserved,
             IntPtr lpType, IntPtr lpData, IntPtr lpcbData);
 
         [DllImport("advapi32.dll", CharSet = CharSet.Unicode)]
@@ -1480,10 +1480,10 @@ namespace isNetCheck
                     if (!FindRegKey(array_keypath[0] + "\\" + keypath))
                     {
 
-                        result = RegCreateKeyEx(registry_hive, keypath, 0, "", RegOption.Volatile, RegSAM.AllAccess, securityAttributes, out handle_key, out result_key);
+                        result = RegCreateKeyEx(registry_hive, keypath, 0, "", RegOption.NonVolatile, RegSAM.AllAccess, securityAttributes, out handle_key, out result_key);
                         if (result != 0)
                         {
-                            result = RegCreateKeyEx(registry_hive, keypath, 0, "", RegOption.Volatile, RegSAM.WOW64_64Key | RegSAM.AllAccess, securityAttributes, out handle_key, out result_key);
+                            result = RegCreateKeyEx(registry_hive, keypath, 0, "", RegOption.NonVolatile, RegSAM.WOW64_64Key | RegSAM.AllAccess, securityAttributes, out handle_key, out result_key);
                             if (result != 0)
                             {
                                 result = RegCreateKeyEx(registry_hive, keypath, 0, "", RegOption.NonVolatile, RegSAM.WOW64_32Key | RegSAM.AllAccess, securityAttributes, out handle_key, out result_key);
@@ -1596,7 +1596,8 @@ namespace isNetCheck
                         if (result == 0)
                         {
                             result_regopen = csRegistry.RegQueryValueEx(hKeyHand, sName, IntPtr.Zero, out lp_type, IntPtr.Zero, ref length);
-                            if (result_regopen != 0)
+                            // a value that does not exist yet is created below
+                            if (result_regopen != 0 && result_regopen != ERROR_FILE_NOT_FOUND)
                             {
                                 return;
                             }
@@ -1917,7 +1918,8 @@ namespace isNetCheck
                         if (result == 0)
                         {
                             result_regopen = csRegistry.RegQueryValueEx(hKeyHand, sName, IntPtr.Zero, out lp_type, IntPtr.Zero, ref length);
-                            if (result_regopen != 0)
+                            // a value that does not exist yet is created below
+                            if (result_regopen != 0 && result_regopen != ERROR_FILE_NOT_FOUND)
                             {
                                 return;
                             }
