@@ -108,14 +108,14 @@ Module _modRegistry
                         RegCloseKey(lnghKey)
                     End If
                 End If
-				lng_Return = RegOpenKeyEx(hkey, keyPath, 0&, &H20219&, lnghKey)
+				lng_Return = RegOpenKeyEx(hkey, keyPath, 0&, KEY_READ6432, lnghKey)
                 If lng_Return = 0 Then
                     lngRetVal = RegQueryValueEx(lnghKey, key, 0&, _
                        lngValueType, Space(lngDataBufferSize), lngDataBufferSize)
                 End If
                 If lng_Return <> 0 Or lngRetVal <> 0 Then
                     If lng_Return = 0 Then RegCloseKey(lnghKey)
-                    lng_Return = RegOpenKeyEx(hkey, keyPath, 0&, &H20119&, lnghKey)
+                    lng_Return = RegOpenKeyEx(hkey, keyPath, 0&, KEY_READ6464, lnghKey)
                     If lng_Return = 0 Then
                         lngRetVal = RegQueryValueEx(lnghKey, key, 0&, _
                            lngValueType, Space(lngDataBufferSize), lngDataBufferSize)
@@ -203,9 +203,9 @@ READ_VALUE:
 		If InStr(1, modOS.User_Os, "64") > 0 Then
 			lng_Return = 0
 			lngRetVal = 1000
-			lngRetVal = RegOpenKeyEx(hkey, keyPath, 0&, &H20219&, lngResult)
+			lngRetVal = RegOpenKeyEx(hkey, keyPath, 0&, KEY_READ6432, lngResult)
 			If lngRetVal <> 0 Then
-				lngRetVal = RegOpenKeyEx(hkey, keyPath, 0&, &H20119&, lngResult)
+				lngRetVal = RegOpenKeyEx(hkey, keyPath, 0&, KEY_READ6464, lngResult)
 				If lngRetVal = 0 Then
 				    '정상
 				Else
@@ -419,11 +419,11 @@ READ_VALUE:
 		lngDataBufferSize = 1000
 
 		'증권서버에서도 정상적으로 동작가능하도록 변경
-		lngResults = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strKey, 0&, &H20219&, hSubKey_Enum)
+		lngResults = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strKey, 0&, KEY_READ6432, hSubKey_Enum)
 		If lngResults = 0 Then
 			'정상
 		Else
-			lngResults = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strKey, 0&, &H20119&, hSubKey_Enum)
+			lngResults = RegOpenKeyEx(HKEY_LOCAL_MACHINE, strKey, 0&, KEY_READ6464, hSubKey_Enum)
 			If lngResults = 0 Then
 				'정상
 			Else

@@ -95,10 +95,10 @@ vista_64_patch_64:
                         ' Two access masks are tried in turn. If both opens fail, control jumps to
                         ' the final Return with False, skipping enumeration and RegCloseKey, so no
                         ' handle is closed that was never opened.
-                        cRet = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regbase, 0, &H20219, phkResult)
+                        cRet = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regbase, 0, KEY_READ6432, phkResult)
                         If cRet = ERROR_SUCCESS Then
                         Else
-                            cRet = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regbase, 0, &H20119, phkResult)
+                            cRet = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regbase, 0, KEY_READ6464, phkResult)
                             If cRet = ERROR_SUCCESS Then '64bit
                             Else
                                 GoTo vista_64_patch_32
@@ -208,10 +208,10 @@ vista_64_patch_32:
                 End If
             Else
 vista_64_patch_64:
-                cRet = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regbase, 0, &H20219, phkResult)
+                cRet = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regbase, 0, KEY_READ6432, phkResult)
                 If cRet = ERROR_SUCCESS Then
                 Else
-                    cRet = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regbase, 0, &H20119, phkResult)
+                    cRet = RegOpenKeyEx(HKEY_LOCAL_MACHINE, regbase, 0, KEY_READ6464, phkResult)
                     If cRet = ERROR_SUCCESS Then '64bit
                     Else
                         GoTo vista_64_patch_32
