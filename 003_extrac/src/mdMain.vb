@@ -8,27 +8,27 @@ Module mdMain
     Private Declare Function ExtractFiles Lib "advpack.dll" (ByVal pszCabName As String, ByVal pszExpandDir As String, ByVal dwFlags As Integer, ByVal pszFileList As String, ByVal lpReserved As IntPtr, ByVal dwReserved As Integer) As Integer
     Public Sub Main()
         Dim cmdline As String
-        Dim splaa() As String
+        Dim strArgs() As String
         Dim strFolder As String
         Dim strOriginalname As String
         Dim strNewName As String
-        Dim strNewfullfile As String
+        Dim strExtractedName As String
         Try
             cmdline = Trim(VB.Command)
-            splaa = Split(cmdline, ",")
+            strArgs = Split(cmdline, ",")
             ' Expects comma-separated arguments: folder, cabinet file name, target file name, all
             ' resolved inside the folder.
-            If UBound(splaa) > 1 Then
-                strFolder = splaa(0)
+            If UBound(strArgs) > 1 Then
+                strFolder = strArgs(0)
                 If Right(strFolder, 1) <> "\" Then
                     strFolder = strFolder & "\"
                 End If
-                strOriginalname = splaa(1)
-                strNewName = splaa(2)
+                strOriginalname = strArgs(1)
+                strNewName = strArgs(2)
                 ' Derives the extracted XML name from the cabinet name, e.g. "data_1.cab" becomes
                 ' "data.cab", then "data.xml".
-                strNewfullfile = Replace(strOriginalname, "_1.cab", ".cab")
-                strNewfullfile = Replace(strNewfullfile, ".cab", ".xml")
+                strExtractedName = Replace(strOriginalname, "_1.cab", ".cab")
+                strExtractedName = Replace(strExtractedName, ".cab", ".xml")
                 ' Rename fails if the destination exists, so any old target is removed first.
                 If File.Exists(strFolder & strNewName) Then
                     Try
@@ -48,7 +48,7 @@ Module mdMain
                         System.Windows.Forms.Application.DoEvents()
                         Threading.Thread.Sleep(100)
                     Next
-                    Rename(strFolder & strNewfullfile, strFolder & strNewName)
+                    Rename(strFolder & strExtractedName, strFolder & strNewName)
                 Catch ex As Exception
                     Environment.Exit(1)
                 End Try
