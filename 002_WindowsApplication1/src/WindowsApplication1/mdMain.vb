@@ -41,11 +41,11 @@ Module mdMain
         If g_PrevInstance() Then End
 
         Dim Parameters As String = Trim(Command())
-        Dim Seconds, fCheck As Integer
+        Dim nPass, nWait As Integer
         Dim ini_file, user_name As String
-        Dim net_Ava As Net.HttpWebResponse
+        Dim net_Res As Net.HttpWebResponse
         Dim net_Req As Net.HttpWebRequest
-        Dim read_json_current As String
+        Dim read_current As String
         user_name = gGetUserName()
         ini_file = My.Application.Info.DirectoryPath & "\"
         ini_file = ini_file & "user\" & user_name & "\user_setting.ini"
@@ -54,10 +54,10 @@ Module mdMain
 
             isInternet = False
             isNet = False
-            read_json_current = g_read_Ini("userinfo", "current", ini_file)
+            read_current = g_read_Ini("userinfo", "current", ini_file)
             ' The comparison ignores case. While "current" reads downloading, the "internet" key
             ' is rewritten every 300 ms, seven times per pass.
-            If UCase(read_json_current) = UCase("downloading") Then
+            If UCase(read_current) = UCase("downloading") Then
                 g_Set_Ini("userinfo", "internet", My.Computer.Network.IsAvailable, ini_file)
                 Application.DoEvents()
                 System.Threading.Thread.Sleep(200)
@@ -65,16 +65,16 @@ Module mdMain
                     If My.Computer.Network.IsAvailable Then
                         If Parameters <> "" Then
                             net_Req = CType(Net.WebRequest.Create(Parameters), Net.HttpWebRequest)
-                            net_Ava = CType(net_Req.GetResponse, Net.HttpWebResponse)
+                            net_Res = CType(net_Req.GetResponse, Net.HttpWebResponse)
                             ' GetResponse throws on 4xx and 5xx replies, so those reach the Catch
                             ' block. Only other non-error codes land in the Else branch.
-                            If net_Ava.StatusCode = Net.HttpStatusCode.OK Then
+                            If net_Res.StatusCode = Net.HttpStatusCode.OK Then
                                 isNet = True
                             Else
                                 isNet = False
                             End If
 
-                            net_Ava.Close()
+                            net_Res.Close()
 
                         Else
                             isNet = True
@@ -94,7 +94,7 @@ Module mdMain
                     System.Threading.Thread.Sleep(200)
                     ' There are 7 passes of 300 ms, about 2.1 s, so the full downloading pass
                     ' takes roughly 2.7 s plus the request time.
-                    For Seconds = 0 To 6
+                    For nPass = 0 To 6
                         g_Set_Ini("userinfo", "internet", My.Computer.Network.IsAvailable, ini_file)
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(300)
@@ -106,7 +106,7 @@ Module mdMain
                     g_Set_Ini("userinfo", "network", CStr(isNet) & "-" & Timer.ToString, ini_file)
                     Application.DoEvents()
                     System.Threading.Thread.Sleep(200)
-                    For Seconds = 0 To 6
+                    For nPass = 0 To 6
                         g_Set_Ini("userinfo", "internet", My.Computer.Network.IsAvailable, ini_file)
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(300)
@@ -124,14 +124,14 @@ Module mdMain
 
                         If Parameters <> "" Then
                             net_Req = CType(Net.WebRequest.Create(Parameters), Net.HttpWebRequest)
-                            net_Ava = CType(net_Req.GetResponse, Net.HttpWebResponse)
-                            If net_Ava.StatusCode = Net.HttpStatusCode.OK Then
+                            net_Res = CType(net_Req.GetResponse, Net.HttpWebResponse)
+                            If net_Res.StatusCode = Net.HttpStatusCode.OK Then
                                 isNet = True
                             Else
                                 isNet = False
                             End If
 
-                            net_Ava.Close()
+                            net_Res.Close()
 
                         Else
                             isNet = True
@@ -144,14 +144,14 @@ Module mdMain
 
                     ' There are 8 waits of 200 ms, 1.6 s in all, with the message pump kept
                     ' running.
-                    For fCheck = 0 To 7
+                    For nWait = 0 To 7
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(200)
                     Next
                 Catch ex As Exception
                     Err.Clear()
                     g_Set_Ini("userinfo", "network", CStr(isNet) & "-" & Timer.ToString, ini_file)
-                    For fCheck = 0 To 7
+                    For nWait = 0 To 7
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(200)
                     Next
@@ -181,11 +181,8 @@ Module mdMain
     ''' write that fails is silent.
     ''' </summary>
     Sub g_Set_Ini(ByVal Section As String, ByVal Key As String, ByVal Value As String, Optional ByVal sFile As String = "")
-        Dim result As Integer
         Try
-
-
-            result = WritePrivateProfileString(Section, Key, Value, sFile)
+            WritePrivateProfileString(Section, Key, Value, sFile)
 
         Catch ex As Exception
 
@@ -200,11 +197,8 @@ Module mdMain
 
         Dim temp As New System.Text.StringBuilder(4096)
 
-        Dim res As Integer
-
         Try
-            Dim Default_value As String = ""
-            res = GetPrivateProfileString(Section, Key, Default_value, temp, 4096, sFile)
+            GetPrivateProfileString(Section, Key, "", temp, 4096, sFile)
             g_read_Ini = Trim(temp.ToString)
 
         Catch ex As Exception

@@ -38,18 +38,18 @@ Module modProcess
         Try
 
             Dim CurrentSessionId As Integer
-            Dim pCalc As Process
-            Dim pCalculators As Process()
+            Dim pProc As Process
+            Dim pProcesses As Process()
 
             CurrentSessionId = Diagnostics.Process.GetCurrentProcess().SessionId
             sSplit = Split(sProcessName, ".")
 
-            pCalculators = System.Diagnostics.Process.GetProcessesByName(sSplit(0))
+            pProcesses = System.Diagnostics.Process.GetProcessesByName(sSplit(0))
 
             booArrFound = False
-            For Each pCalc In pCalculators
+            For Each pProc In pProcesses
                 ' Only processes in the same session count as found.
-                If UCase(pCalc.ProcessName) = UCase(sSplit(0)) And pCalc.SessionId = CurrentSessionId Then
+                If UCase(pProc.ProcessName) = UCase(sSplit(0)) And pProc.SessionId = CurrentSessionId Then
                     booArrFound = True
                     Exit For
                 End If
@@ -88,32 +88,32 @@ Module modProcess
     ''' for a missing name. valueKind changes only when the value exists.
     ''' </summary>
     Public Function g_Get_RegValue(ByVal hkey As Long, ByVal keyPath As String, ByVal key As String, Optional ByRef valueKind As Microsoft.Win32.RegistryValueKind = RegistryValueKind.String) As Object
-        Dim lplhKey As RegistryKey = Nothing
+        Dim regKey As RegistryKey = Nothing
         Try
             Select Case hkey
                 Case HKEY_CLASSES_ROOT
-                    lplhKey = Registry.ClassesRoot.OpenSubKey(keyPath)
+                    regKey = Registry.ClassesRoot.OpenSubKey(keyPath)
                 Case HKEY_CURRENT_CONFIG
-                    lplhKey = Registry.CurrentConfig.OpenSubKey(keyPath)
+                    regKey = Registry.CurrentConfig.OpenSubKey(keyPath)
                 Case HKEY_CURRENT_USER
-                    lplhKey = Registry.CurrentUser.OpenSubKey(keyPath)
+                    regKey = Registry.CurrentUser.OpenSubKey(keyPath)
                 Case HKEY_DYN_DATA
-                    lplhKey = Registry.DynData.OpenSubKey(keyPath)
+                    regKey = Registry.DynData.OpenSubKey(keyPath)
                 Case HKEY_LOCAL_MACHINE
-                    lplhKey = Registry.LocalMachine.OpenSubKey(keyPath)
+                    regKey = Registry.LocalMachine.OpenSubKey(keyPath)
                 Case HKEY_PERFORMANCE_DATA
-                    lplhKey = Registry.PerformanceData.OpenSubKey(keyPath)
+                    regKey = Registry.PerformanceData.OpenSubKey(keyPath)
                 Case HKEY_USERS
-                    lplhKey = Registry.Users.OpenSubKey(keyPath)
+                    regKey = Registry.Users.OpenSubKey(keyPath)
             End Select
 
-            If IsNothing(lplhKey) Then Return ""
-            valueKind = lplhKey.GetValueKind(key)
-            Return lplhKey.GetValue(key)
+            If IsNothing(regKey) Then Return ""
+            valueKind = regKey.GetValueKind(key)
+            Return regKey.GetValue(key)
         Catch ex As Exception
             Return ""
         Finally
-            If lplhKey IsNot Nothing Then lplhKey.Close()
+            If regKey IsNot Nothing Then regKey.Close()
         End Try
     End Function
     ''' <summary>
@@ -121,18 +121,18 @@ Module modProcess
     ''' in other sessions are ignored.
     ''' </summary>
     Public Function g_PrevInstance() As Boolean
-        Dim pCalculators As Process()
+        Dim pProcesses As Process()
         Dim nSessionId As Integer
         Dim pProcess As Process
 
-        pCalculators = System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
-        If UBound(pCalculators) < 0 Then
+        pProcesses = System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
+        If UBound(pProcesses) < 0 Then
             Return False
         End If
 
         nSessionId = System.Diagnostics.Process.GetCurrentProcess().SessionId
 
-        For Each pProcess In pCalculators
+        For Each pProcess In pProcesses
             If nSessionId = pProcess.SessionId And System.Diagnostics.Process.GetCurrentProcess().Id <> pProcess.Id Then
                 Return True
             End If

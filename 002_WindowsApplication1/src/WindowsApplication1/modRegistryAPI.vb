@@ -87,7 +87,6 @@ Module modRegistryAPI
         Dim hCurrentKey As Integer
         Dim lResult As Integer
         Dim lValueType As Integer
-        Dim lBuffer As Integer
         Dim strBuffer As String
         Dim success As Long
         Dim bFound As Boolean = False

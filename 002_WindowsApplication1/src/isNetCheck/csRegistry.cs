@@ -229,7 +229,6 @@ namespace isNetCheck
             int ikp;
             int ui_scalar;
             Int64 int64_scalar;
-            string[] string_multi;
 
             result_data_string = "";
             try
@@ -387,7 +386,7 @@ namespace isNetCheck
             IntPtr hKeyHand = IntPtr.Zero;
             string sKeyName = String.Empty;
             Int32 result;
-            Int64 result_data_double;
+            Int64 result_data_int64;
             string[] array_keypath;
             string keypath;
             int result_regopen = -1;
@@ -401,7 +400,7 @@ namespace isNetCheck
             int ui_scalar;
             Int64 int64_scalar;
 
-            result_data_double = 0;
+            result_data_int64 = 0;
             try
             {
                 //DIVIDE THE KEYPATH
@@ -480,12 +479,12 @@ namespace isNetCheck
                             result_regopen = csRegistry.RegQueryValueEx(hKeyHand, sName, IntPtr.Zero, out lp_type, IntPtr.Zero, ref length);
                             if (result_regopen != 0)
                             {
-                                return result_data_double;
+                                return result_data_int64;
                             }
                         }
                         else
                         {
-                            return result_data_double;
+                            return result_data_int64;
                         }
                     }
                 }
@@ -504,7 +503,7 @@ namespace isNetCheck
                                 ui_scalar = key_data[0] | (key_data[1] << 8) | (key_data[2] << 16) | (key_data[3] << 24);
                             else
                                 ui_scalar = 0;
-                            result_data_double = (Int64)ui_scalar;
+                            result_data_int64 = ui_scalar;
                             bExist = true;
                             break;
                         case REG_QWORD:
@@ -513,7 +512,7 @@ namespace isNetCheck
                                              ((Int64)key_data[4] << 32) | ((Int64)key_data[5] << 40) | ((Int64)key_data[6] << 48) | ((Int64)key_data[7] << 56);
                             else
                                 int64_scalar = 0;
-                            result_data_double = int64_scalar;
+                            result_data_int64 = int64_scalar;
                             bExist = true;
                             break;
 
@@ -529,9 +528,9 @@ namespace isNetCheck
             }
             catch (Exception)
             {
-                return result_data_double;
+                return result_data_int64;
             }
-            return result_data_double;
+            return result_data_int64;
         }
 
         public string[] GetRegMultiStringValue(string sKeyPath, string sName, ref bool bExist)
@@ -657,9 +656,9 @@ namespace isNetCheck
                 if (IntPtr.Zero != hKeyHand)
                     csRegistry.RegCloseKey(hKeyHand);
             }
-            catch (Exception renewale)
+            catch (Exception ex)
             {
-                MessageBox.Show(renewale.Message);
+                MessageBox.Show(ex.Message);
                 return result_data_multistring;
             }
             return result_data_multistring;
@@ -680,7 +679,7 @@ namespace isNetCheck
             string[] results = null;
             int i;
             char[] bufferName;
-            string resutlEnumKey;
+            string resultEnumKey;
             try
             {
                 //DIVIDE THE KEYPATH
@@ -752,14 +751,14 @@ namespace isNetCheck
                         results = new string[cnt_sub];
                         i = 0;
                         bufferName = new char[1024];
-                        resutlEnumKey = "";
+                        resultEnumKey = "";
                         while (i < cnt_sub)
                         {
                             bufferName.Initialize();
                             int cchValue = bufferName.Length;
-                            if (RegEnumKey(hKeyHand, i, ref resutlEnumKey) == 0)
+                            if (RegEnumKey(hKeyHand, i, ref resultEnumKey) == 0)
                             {
-                                results[i++] = resutlEnumKey;
+                                results[i++] = resultEnumKey;
                             }
                             else
                             {
@@ -778,7 +777,7 @@ namespace isNetCheck
                     return new String[0];
                 }
             }
-            catch (Exception errors)
+            catch (Exception)
             {
                 return new String[0];
             }
@@ -875,7 +874,7 @@ namespace isNetCheck
                         {
                             bufferName.Initialize();
                             cchValue = (uint)bufferName.Length;
-                            result = RegEnumValue(hKeyHand, (uint)i, bufferName, ref cchValue, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero);
+                            result = RegEnumValue(hKeyHand, i, bufferName, ref cchValue, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero);
                             if (result == 0)
                             {
                                 results[i++] = ArrayToString(bufferName);
@@ -897,7 +896,7 @@ namespace isNetCheck
                     return new String[0];
                 }
             }
-            catch (Exception errors)
+            catch (Exception)
             {
                 return new String[0];
             }
@@ -1132,10 +1131,8 @@ namespace isNetCheck
             Int32 result;
             string[] array_keypath;
             string keypath;
-            int result_regopen;
             RegistryHive registry_hive = RegistryHive.LocalMachine;
             bool key_exist = false;
-            uint lp_type;
             int ikp;
             IntPtr resulthandle;
 
@@ -1228,10 +1225,8 @@ namespace isNetCheck
             Int32 result;
             string[] array_keypath;
             string keypath;
-            int result_regopen;
             RegistryHive registry_hive = RegistryHive.LocalMachine;
             bool key_exist = false;
-            uint lp_type;
             int ikp;
             bool result_key;
             try
@@ -1494,7 +1489,7 @@ namespace isNetCheck
                 }
                 return;
             }
-            catch (Exception errors)
+            catch (Exception)
             {
                 return;
             }
@@ -1669,7 +1664,7 @@ namespace isNetCheck
                 }
                 csRegistry.RegSetValueEx(hKeyHand, sName, 0, lp_type_to_set, array_value, ((uint)array_value.Length));
             }
-            catch (Exception errors)
+            catch (Exception)
             {
                 return;
             }
@@ -1816,7 +1811,7 @@ namespace isNetCheck
                     csRegistry.RegCloseKey(hKeyHand);
                 return;
             }
-            catch (Exception errors)
+            catch (Exception)
             {
                 return;
             }
@@ -1973,7 +1968,7 @@ namespace isNetCheck
                     csRegistry.RegCloseKey(hKeyHand);
                 return;
             }
-            catch (Exception errors)
+            catch (Exception)
             {
                 return;
             }
@@ -2074,7 +2069,7 @@ namespace isNetCheck
                     csRegistry.RegCloseKey(hKeyHand);
                 return;
             }
-            catch (Exception errors)
+            catch (Exception)
             {
                 return;
             }
@@ -2183,7 +2178,7 @@ namespace isNetCheck
                     csRegistry.RegCloseKey(hKeyHand);
                 return;
             }
-            catch (Exception errors)
+            catch (Exception)
             {
                 return;
             }
