@@ -166,13 +166,13 @@ Module _modDownload
         Try
             Dim reqHttp As HttpWebRequest
             Dim rspHttp As HttpWebResponse
-            Dim remoteStream, sw As Stream
+            Dim remoteStream As Stream
 
             Dim fileSize As Long
 
             Dim bytes(BUFFERSIZE) As Byte
             Dim localStream As FileStream
-            Dim count1 As Integer: Dim count2 As Integer
+            Dim count1 As Integer
             Dim lastPos As Integer
             Dim tmpSize As Long
             Dim sOUTPUTFILE_Full As String

@@ -23,7 +23,6 @@ Err_Proc:
     Public Function createFile(ByVal filepath As String, ByVal overWrite As Boolean) As Integer
         ' Keeps the trailing backslash, e.g. "C:\a\b.txt" gives "C:\a\".
         Dim sub_dir As String = Left(filepath, InStrRev(filepath, "\", , CompareMethod.Text))
-        Dim fs As FileStream
         Try
             If Directory.Exists(sub_dir) = False Then
                 Directory.CreateDirectory(Left(filepath, InStrRev(filepath, "\", , CompareMethod.Text)))
@@ -196,7 +195,6 @@ Err_Proc:
     '     movePath    String : 이동할 경로
     '     overWrite   Boolean : 파일이 존재하면 덮어쓰기를 허용하는지에 대한 여부
     Public Function moveFile(ByVal filePath As String, ByVal movePath As String, ByVal overwrite As Boolean) As Integer
-        Dim fs As System.IO.FileInfo
         Dim sub_dir As String = Left(movePath, InStrRev(movePath, "\", , CompareMethod.Text))
         
 
@@ -410,11 +408,9 @@ Err_Proc:
 
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Public Function Get_Path(ByRef sfilename As String) As String
-        Const lsI_Name As String = "GetPath,"
 
         Dim lsPath_Name As String, lsTmp As String
         Dim liPos As Short
-        Dim i As Integer
 
         lsTmp = sfilename
         liPos = InStrRev(lsTmp, "\")
@@ -427,11 +423,9 @@ Err_Proc:
     ''' "C:\a\b.txt" gives "b.txt"; a string with no backslash is returned whole.
     ''' </summary>
     Public Function Get_Filename(ByRef sfilename As String) As String
-        Const lsI_Name As String = "GetPath,"
 
         Dim lsPath_Name As String, lsTmp As String
         Dim liPos As Short
-        Dim i As Integer
 
         lsTmp = sfilename
         liPos = InStrRev(lsTmp, "\")

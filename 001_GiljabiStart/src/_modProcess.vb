@@ -256,7 +256,6 @@ ErrFunction:
 		Dim nCount As Integer = processes.Length
 		' VB array bounds are upper bounds, so there is one slot more than there are processes.
 		Dim arrRet(nCount) As String
-		Dim ret As String
 		Dim nIndex2 As Integer
 		Dim modules As Diagnostics.ProcessModuleCollection
 		Dim module_ As Diagnostics.ProcessModule
@@ -289,7 +288,6 @@ ErrFunction:
 
 		Dim nIndex2 As Integer
 		Dim arrResult() As String
-		Dim ar As String()
 		Dim nDx As Integer
 		nDx = 0
 		ReDim arrResult(1)

@@ -633,14 +633,11 @@ Err_File_Load:
     Public Function Get_Remove_SWRecheck(ByRef parId As String, ByRef parStr As String) As Boolean
         Dim Xdoc As XmlDocument
         Dim xspc_node As XmlNode
-        Dim xFind_val, gver, up_patch, gFileExist As String
+        Dim xFind_val, up_patch As String
         Dim drv_checked As Boolean
         Dim up_down_inst As XmlNodeList
-        Dim p_i As Short
-        Dim gArr() As String
         Dim giArr() As String
         Dim gcmp As String
-        Dim gcmp_Arr() As String
         Dim reg_con, reg_key, reg_val As String
         Dim gCurrdate As Date
         Dim BinPath As String

@@ -27,7 +27,6 @@ Module modDownloading
     Public cur_SiteFileSize As Long
 
     Public Function checkNetWork() As Boolean
-        Dim sURL As String
 
         If My.Computer.Network.IsAvailable = True Then
             checkNetWork = True
@@ -37,8 +36,6 @@ Module modDownloading
     End Function
 
     Public Function connectNetwork(ByVal cnt As Integer) As Boolean
-        Dim dhcpInfo As String
-        Dim sURL As String
         Dim tf As Boolean
 
         If My.Computer.Network.IsAvailable = True Then
@@ -92,8 +89,7 @@ L:
     End Function
 
     Public Function testSite(ByVal cnt As Integer) As Boolean
-        Dim ms As String
-        Dim md As Double, i As Integer
+        Dim i As Integer
 
         Do
             If My.Computer.Network.IsAvailable = True Then
@@ -209,7 +205,6 @@ L:
         Dim DownBuff() As Byte
 
         Dim fTimeStamp As Single
-        Dim sngPercentage As Single
         Dim sngSpeed As Single
         Dim sngTimeLeft As Single
 
@@ -452,22 +447,17 @@ L4:
         Dim DownBuff() As Byte
 
         Dim fTimeStamp As Single
-        Dim sngPercentage As Single
         Dim sngSpeed As Single
         Dim sngTimeLeft As Double
 
         Dim nFileLen As Long
-        Dim nLenReceived As Long
-        Dim nPrevLen As Long
         Dim nStatusBarTextCount As Short
 
-        Dim tKinFileSize As Single
 
         Dim tSize As Long
         Dim ftSize As Long
 
         Dim nTmpLength As Long
-        Dim tmpFile As String
 
         Dim ntmp_CurSize As Single
         Dim ntmp_RuningSize As Long
@@ -478,7 +468,6 @@ L4:
         TmpBuff = New Byte(BUFFERSIZE - 1) {}
         DownBuff = New Byte(BUFFERSIZE) {}
 
-        Dim intT As Integer
         Dim szFileName As String
         szFileName = Right(strDestination, strDestination.Length - InStrRev(strDestination, "\"))
 

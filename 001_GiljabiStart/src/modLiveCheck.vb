@@ -60,8 +60,6 @@ LiveErr:
         Resume Next
     End Function
     Function User_Internet_Link() As String
-        Dim sys_Flag As String
-        Dim user_Flag As String
         Dim site_file_tmp As String
         '============================================
         '각 자회사별 홈페이지별로 변경되는부분 시작
@@ -155,7 +153,6 @@ modVerErr:
 
         Dim file_tmp As String
         Dim bret As Boolean
-        Dim t_Ini_Val As String
         Dim lp As Integer
 
         file_tmp = address & "/update.dat"
@@ -176,12 +173,10 @@ modVerErr:
     End Sub
     Public Function Get_Update_Count() As Integer
         Dim conig_File_Text As String
-        Dim tmpTextIni As String
         Dim i_up As Integer
         Dim arrTemp_line() As String
         Dim arr_temp
         Dim strConfig As String
-        Dim ii_tmp As Integer
 
         strConfig = My.Application.Info.DirectoryPath & "\update.dat"
 

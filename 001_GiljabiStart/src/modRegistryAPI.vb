@@ -54,7 +54,6 @@ Module modRegistryAPI
     Dim keyhand As Integer
     Dim datatype As Integer
     Dim lResult As Integer
-    Dim strBuf As String
     Dim lDataBufSize As Integer
     Dim intZeroPos As Integer
     Dim lValueType As Integer
@@ -128,7 +127,6 @@ RegResult9:
     Dim keyhand As Integer
     Dim datatype As Integer
     Dim lResult As Integer
-    Dim strBuf As String
     Dim lDataBufSize As Integer
     Dim intZeroPos As Integer
     Dim lValueType As Integer
@@ -233,9 +231,7 @@ RegResult9:
     Dim lResult As Long
     Dim strBuf As String
     Dim lDataBufSize As Long
-    Dim lValueType As Long
     Dim lRegResult As Long
-    Dim strData As String
     lDataBufSize = 1000 'long enough for most
     get_Multistring = ""
     If InStr(1, UCase(strPath), UCase("\enum\")) > 0 Then
@@ -327,7 +323,6 @@ RegResult3:
       End If
     End If
 GETVallue:
-    Dim MYDATA As String
     ' Reset to 4 bytes, the size of a DWORD, because the earlier query may have changed this
     ' value.
     lDataBufSize = 4

@@ -10,7 +10,6 @@ Module modSetup_FileSrc
     Dim orootNode As System.Xml.XmlElement
     Dim onode As System.Xml.XmlNode
     Dim onodelist
-    Dim ochildclistNode As System.Xml.XmlNode
     Dim stritem_id As String
     Dim strSrc As String
     Dim oAttr As System.Xml.XmlAttribute
