@@ -10,7 +10,7 @@ Module _modDisplay
     ''' missing member fails only at run time. Opacity runs from 0 to 1, and the default of 1 leaves
     ''' the window fully opaque.
     ''' </summary>
-    Public Function g_TransparentWinodow(ByVal formName As Object, ByVal x As Integer, ByVal y As Integer, Optional ByVal sgValue As Single = 1) As Boolean
+    Public Function g_TransparentWindow(ByVal formName As Object, ByVal x As Integer, ByVal y As Integer, Optional ByVal sgValue As Single = 1) As Boolean
 
         With formName
                 .Left = x
@@ -40,46 +40,46 @@ Module _modDisplay
         Dim capPO3() As Point
         Dim capPO4() As Point
 
-        Dim kang As Single
-        Dim ktwo As Single
+        Dim radius As Single
+        Dim diameter As Single
         Dim fWidth As Single = frm.Width
         Dim fHeight As Single = frm.Height
 
         'start
         'topleft
-        kang = 6
-        ktwo = kang * 2
-        capRC1 = New Rectangle(0, 0, ktwo, ktwo)
+        radius = 6
+        diameter = radius * 2
+        capRC1 = New Rectangle(0, 0, diameter, diameter)
         ReDim capPO1(2)
         capPO1(0) = New Point(0, 0)
-        capPO1(1) = New Point(kang, 0)
-        capPO1(2) = New Point(0, kang)
+        capPO1(1) = New Point(radius, 0)
+        capPO1(2) = New Point(0, radius)
 
         'top right
-        kang = 8
-        ' The bounding square is twice the radius, e.g. kang 8 gives a 16 by 16 square. ktwo is
+        radius = 8
+        ' The bounding square is twice the radius, e.g. radius 8 gives a 16 by 16 square. diameter is
         ' not reset before the bottom-left corner, so that corner also gets radius 8.
-        ktwo = kang * 2
-        capRC2 = New Rectangle(fWidth - ktwo, 0, ktwo, ktwo)
+        diameter = radius * 2
+        capRC2 = New Rectangle(fWidth - diameter, 0, diameter, diameter)
         ReDim capPO2(2)
-        capPO2(0) = New Point(fWidth - kang, 0)
+        capPO2(0) = New Point(fWidth - radius, 0)
         capPO2(1) = New Point(fWidth, 0)
-        capPO2(2) = New Point(fWidth, kang)
+        capPO2(2) = New Point(fWidth, radius)
 
         'bottom left
-        capRC3 = New Rectangle(0, fHeight - ktwo, ktwo, ktwo)
+        capRC3 = New Rectangle(0, fHeight - diameter, diameter, diameter)
         ReDim capPO3(2)
-        capPO3(0) = New Point(0, fHeight - kang)
+        capPO3(0) = New Point(0, fHeight - radius)
         capPO3(1) = New Point(0, fHeight)
-        capPO3(2) = New Point(kang, fHeight)
+        capPO3(2) = New Point(radius, fHeight)
 
         'bottom right
-        kang = 10
-        ktwo = kang * 2
-        capRC4 = New Rectangle(fWidth - ktwo, fHeight - ktwo, ktwo, ktwo)
+        radius = 10
+        diameter = radius * 2
+        capRC4 = New Rectangle(fWidth - diameter, fHeight - diameter, diameter, diameter)
         ReDim capPO4(2)
-        capPO4(0) = New Point(fWidth, fHeight - kang)
-        capPO4(1) = New Point(fWidth - kang, fHeight)
+        capPO4(0) = New Point(fWidth, fHeight - radius)
+        capPO4(1) = New Point(fWidth - radius, fHeight)
         capPO4(2) = New Point(fWidth, fHeight)
 
         '조립and그리기
@@ -126,40 +126,40 @@ Module _modDisplay
         Dim capPO3() As Point
         Dim capPO4() As Point
 
-        Dim kang As Single
-        Dim ktwo As Single
+        Dim radius As Single
+        Dim diameter As Single
         Dim fWidth As Single = frm.Width
         Dim fHeight As Single = frm.Height
 
         'start
         'topleft
-        kang = 6
-        ktwo = kang * 2
-        capRC1 = New Rectangle(0, 0, ktwo, ktwo)
+        radius = 6
+        diameter = radius * 2
+        capRC1 = New Rectangle(0, 0, diameter, diameter)
         ReDim capPO1(2)
         capPO1(0) = New Point(0, 0)
-        capPO1(1) = New Point(kang, 0)
-        capPO1(2) = New Point(0, kang)
+        capPO1(1) = New Point(radius, 0)
+        capPO1(2) = New Point(0, radius)
 
         'top right
-        capRC2 = New Rectangle(fWidth - ktwo, 0, ktwo, ktwo)
+        capRC2 = New Rectangle(fWidth - diameter, 0, diameter, diameter)
         ReDim capPO2(2)
-        capPO2(0) = New Point(fWidth - kang, 0)
+        capPO2(0) = New Point(fWidth - radius, 0)
         capPO2(1) = New Point(fWidth, 0)
-        capPO2(2) = New Point(fWidth, kang)
+        capPO2(2) = New Point(fWidth, radius)
 
         'bottom left
-        capRC3 = New Rectangle(0, fHeight - ktwo, ktwo, ktwo)
+        capRC3 = New Rectangle(0, fHeight - diameter, diameter, diameter)
         ReDim capPO3(2)
-        capPO3(0) = New Point(0, fHeight - kang)
+        capPO3(0) = New Point(0, fHeight - radius)
         capPO3(1) = New Point(0, fHeight)
-        capPO3(2) = New Point(kang, fHeight)
+        capPO3(2) = New Point(radius, fHeight)
 
         'bottom right
-        capRC4 = New Rectangle(fWidth - ktwo, fHeight - ktwo, ktwo, ktwo)
+        capRC4 = New Rectangle(fWidth - diameter, fHeight - diameter, diameter, diameter)
         ReDim capPO4(2)
-        capPO4(0) = New Point(fWidth, fHeight - kang)
-        capPO4(1) = New Point(fWidth - kang, fHeight)
+        capPO4(0) = New Point(fWidth, fHeight - radius)
+        capPO4(1) = New Point(fWidth - radius, fHeight)
         capPO4(2) = New Point(fWidth, fHeight)
 
         '조립and그리기

@@ -455,7 +455,7 @@ Module user_Msg_
 
     End Sub
 
-    Public Sub opt_All_Catpion(ByRef frm As Object)
+    Public Sub opt_All_Caption(ByRef frm As Object)
 
 
         Dim xmlDoc As clsXML

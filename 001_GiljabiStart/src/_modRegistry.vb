@@ -194,7 +194,7 @@ READ_VALUE:
 	Public Function g_Get_RegSubKeyCount(ByVal hkey As Long, ByVal keyPath As String, ByVal key As String, Optional ByRef valueKind As RegistryValueKind = RegistryValueKind.String) As Integer
 		Dim lngResult As Integer
 		Dim i As Integer
-		Dim lpKiName As String = ""
+		Dim lpKeyName As String = ""
 		Dim lng_Return As Integer
 		Dim lngRetVal As Long
 		Dim regKey As Microsoft.Win32.RegistryKey
@@ -216,7 +216,7 @@ READ_VALUE:
 			i = 0
 			lng_Return = 0
 			Do
-				lngRetVal = g_RegEnumKey(lngResult, i, lpKiName)
+				lngRetVal = g_RegEnumKey(lngResult, i, lpKeyName)
 				If lngRetVal = ERROR_NO_MORE_ITEMS Then
 					Exit Do
 				ElseIf lngRetVal = ERROR_SUCCESS Then
@@ -411,7 +411,7 @@ READ_VALUE:
 		Dim i As Integer
 		Dim hSubKey_Enum As Integer
 		Dim strKey As String
-		Dim strKiName As String = ""
+		Dim strKeyName As String = ""
 		Dim lngResults As Long
 		Dim lngDataBufferSize As Integer
 
@@ -434,12 +434,12 @@ READ_VALUE:
 		i = 0
 
 		Do
-			lngResults = g_RegEnumKey(hSubKey_Enum, i, strKiName)
+			lngResults = g_RegEnumKey(hSubKey_Enum, i, strKeyName)
 
 			If lngResults = ERROR_NO_MORE_ITEMS Then
 				Exit Do
 			ElseIf lngResults = ERROR_SUCCESS Then
-				strKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\Authentication\LogonUI\SessionData\" & strKiName
+				strKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\Authentication\LogonUI\SessionData\" & strKeyName
 				str_Value = g_Get_RegValue(HKEY_LOCAL_MACHINE, strKey, "LoggedOnUsername")
 				If str_Value <> "" Then
 					str_UserName = str_UserName & Replace(str_Value, ".\", "") & ","

@@ -36,7 +36,7 @@ Friend Class frmDownTmp
     'Form mosue move variable
     '============================================
     Dim Moving As Boolean
-    Dim mx As Single, my_Renamed As Single
+    Dim mouseX As Single, mouseY As Single
     Dim Img_AniCnt As Short
     Public Sub Frm_Mouse_Drag(ByRef index As Short)
         ' Only 1 starts a drag; any other value stops it.
@@ -256,8 +256,8 @@ Friend Class frmDownTmp
 
         ' Any button starts a drag, and MouseUp ends it.
         Call Frm_Mouse_Drag(1)
-        mx = X
-        my_Renamed = Y
+        mouseX = X
+        mouseY = Y
     End Sub
 
     Private Sub frmDownTmp_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
@@ -273,7 +273,7 @@ Friend Class frmDownTmp
             ' Both the grab point and the current point are in twips, so the form moves by the
             ' pointer delta. For example, pressing at 10 px and moving to 15 px moves the form 5
             ' px right. BoundsSpecified X Or Y makes SetBounds ignore the 0, 0 size.
-            Me.SetBounds(VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Left) + X - mx), VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Top) + Y - my_Renamed), 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
+            Me.SetBounds(VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Left) + X - mouseX), VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Top) + Y - mouseY), 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
         End If
     End Sub
 

@@ -14,7 +14,7 @@ Friend Class frmMSGShow
     Private fY As Integer
     Private lngScaleX As Integer
     Private lngScaleY As Integer
-    Private sss_Size As Short
+    Private slide_Size As Short
     Public ModuleLive As Boolean
     ''' <summary>
     ''' Index 1 starts a drag and any other value ends it. Nothing happens until Form_Show is set at
@@ -34,8 +34,8 @@ Friend Class frmMSGShow
         End If
     End Sub
     Dim Moving As Boolean 'Used for formMove
-    Dim mx As Single
-    Dim my_Renamed As Single 'Used for formMove
+    Dim mouseX As Single
+    Dim mouseY As Single 'Used for formMove
     Private cur_Mouse_Count As Short
 
     Private Sub msgShow_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -75,7 +75,7 @@ Friend Class frmMSGShow
         lbl_Msg.Height = 51
         User_Msg_Click = ""
         MakeWindowLayered(Me.Handle.ToInt32)
-        g_TransparentWinodow(Me, Me.Left, Me.Top, 0.7!)
+        g_TransparentWindow(Me, Me.Left, Me.Top, 0.7!)
         fX = My.Computer.Screen.WorkingArea.Width
         fY = My.Computer.Screen.WorkingArea.Height
         Me.Left = fX - Me.Width - 6
@@ -86,7 +86,7 @@ Friend Class frmMSGShow
         ' 323 by 132 must match Width and Height above. Magenta is also the designer's
         ' TransparencyKey.
         Trans_FormW(Me, RGB(255, 0, 255), 323, 132)
-        sss_Size = 0
+        slide_Size = 0
         ' Chinese locale IDs get an 8 point message font instead of 9.
         If User_Lang_ID = "0804" Or User_Lang_ID = "0404" Or User_Lang_ID = "0C04" Or User_Lang_ID = "1004" Or User_Lang_ID = "1404" Then
             lbl_Msg.Font = New System.Drawing.Font(lbl_Msg.Font.Name, get_FontSize(8))
@@ -109,8 +109,8 @@ Friend Class frmMSGShow
         Dim Y As Single = eventArgs.Y
 
         Frm_Mouse_Drag(1S)
-        mx = X
-        my_Renamed = Y
+        mouseX = X
+        mouseY = Y
     End Sub
     Private Sub msgShow_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         Dim Button As Short = eventArgs.Button \ &H100000
@@ -121,7 +121,7 @@ Friend Class frmMSGShow
         ImgExit.Image = Nothing
 
         If Moving Then
-            SetBounds(Me.Left + X - mx, Me.Top + Y - my_Renamed, 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
+            SetBounds(Me.Left + X - mouseX, Me.Top + Y - mouseY, 0, 0, Windows.Forms.BoundsSpecified.X Or Windows.Forms.BoundsSpecified.Y)
         End If
     End Sub
     Private Sub msgShow_MouseUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
@@ -207,10 +207,10 @@ Friend Class frmMSGShow
 			frmTrans.Show()
 			SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, 3)
 		Else
-			' Top = fY - 7 - sss_Size rises one pixel per tick, so a 132 pixel popup takes 132
+			' Top = fY - 7 - slide_Size rises one pixel per tick, so a 132 pixel popup takes 132
 			' ticks, at least 1.3 s at the 10 ms interval.
-			Me.Top = fY - Me.Height - 7 + Me.Height - sss_Size
-			sss_Size = sss_Size + 1
+			Me.Top = fY - Me.Height - 7 + Me.Height - slide_Size
+			slide_Size = slide_Size + 1
 			System.Windows.Forms.Application.DoEvents()
 		End If
 	End Sub

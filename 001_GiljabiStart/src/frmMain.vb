@@ -920,7 +920,7 @@ ErrorHandler:
         User_Download_Per = 0
         Down_After_Install = False
 
-        User_Cancle = True
+        User_Cancel = True
 
         bmnuRefresh = True
 

@@ -24,7 +24,7 @@ Friend Class frmTrans
         Me.Left = frmMSGShow.Left - 6
         Me.Top = frmMSGShow.Top - 7
 		MakeWindowLayered(Me.Handle.ToInt32)
-		g_TransparentWinodow(Me, Me.Left, Me.Top, 0.6!)
+		g_TransparentWindow(Me, Me.Left, Me.Top, 0.6!)
         Trans_FormW(Me, RGB(255, 0, 255), 335, 146)
         SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, 3)
 	End Sub

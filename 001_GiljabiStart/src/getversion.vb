@@ -839,7 +839,7 @@ Err_File_Load:
     Public Function HW_PriInstall_Check(ByRef parId As String) As String
         Dim Xdoc As XmlDocument
         Dim xup_node As XmlNode
-        Dim Check_Contnet, KeyStr, ValStr, upType As String
+        Dim Check_Content, KeyStr, ValStr, upType As String
         Dim up_down_inst As XmlNodeList
         Dim xRoot As XmlElement
         Xdoc = New XmlDocument
@@ -854,10 +854,10 @@ Err_File_Load:
             User_Install_OK_Vds = xup_node.Attributes.GetNamedItem("up_typevds").InnerText
             User_Install_OK_Ver = xup_node.Attributes.GetNamedItem("up_typever").InnerText
             upType = xup_node.Attributes.GetNamedItem("up_type").InnerText
-            Check_Contnet = xup_node.Attributes.GetNamedItem("up_install_con").InnerText
+            Check_Content = xup_node.Attributes.GetNamedItem("up_install_con").InnerText
             KeyStr = xup_node.Attributes.GetNamedItem("up_install_str").InnerText
             ValStr = xup_node.Attributes.GetNamedItem("up_install_value").InnerText
-            If Get_User_DRVInstall_Status(parId, User_Install_OK_Vds, Check_Contnet, KeyStr, ValStr, "0", "", "") = "1" Then
+            If Get_User_DRVInstall_Status(parId, User_Install_OK_Vds, Check_Content, KeyStr, ValStr, "0", "", "") = "1" Then
                 HW_PriInstall_Check = "1"
 
             End If

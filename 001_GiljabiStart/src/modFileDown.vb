@@ -448,7 +448,7 @@ Module modFileDown
     End Sub                             '전체 다운로드 통합 함수 : 설치 파일 정보를 받아 인터넷으로 복사( 동일한 화일 존재시 실행하지 않고 복사)
     ''' <summary>
     ''' Looks for an item that is selected and downloaded but neither installed nor excluded. On
-    ''' cancel it logs nothing and only resets User_Cancle for the next run.
+    ''' cancel it logs nothing and only resets User_Cancel for the next run.
     ''' </summary>
     Public Sub File_Downloaded(ByRef par_Opt As String)
         Dim Doc As New Xml.XmlDocument
@@ -473,7 +473,7 @@ Module modFileDown
             End If
         Next
         '다운로드 종료 후 취소가 아닌 경우에만 설치 로그 남김
-        If User_Cancle = False Then
+        If User_Cancel = False Then
             If File_Down_Chk Then
                 g_Set_Ini_User("userinfo", "current", "downloaded", "")
                 '**********************************************************************
@@ -495,7 +495,7 @@ Module modFileDown
                 g_Set_Ini_User("userinfo", "current", "start", "")
             End If
         Else
-            User_Cancle = False
+            User_Cancel = False
         End If
     End Sub                                 '다운로드 완료 후 실행처리
     ''' <summary>

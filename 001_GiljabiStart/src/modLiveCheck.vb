@@ -172,7 +172,7 @@ modVerErr:
         End If
     End Sub
     Public Function Get_Update_Count() As Integer
-        Dim conig_File_Text As String
+        Dim config_File_Text As String
         Dim i_up As Integer
         Dim arrTemp_line() As String
         Dim arr_temp
@@ -186,13 +186,13 @@ modVerErr:
 
         Do Until EOF(1)
 
-            conig_File_Text = LineInput(1)
+            config_File_Text = LineInput(1)
 
             ' 주석제거.
-            If (conig_File_Text <> "") And (Left(conig_File_Text, 1) <> ";") And (Trim(conig_File_Text) <> " ") Then
-                If InStr(1, conig_File_Text, "=", CompareMethod.Text) > 0 Then
-                    arrTemp_line = Split(conig_File_Text, "=")
-                    arr_temp = Split(conig_File_Text, "=")
+            If (config_File_Text <> "") And (Left(config_File_Text, 1) <> ";") And (Trim(config_File_Text) <> " ") Then
+                If InStr(1, config_File_Text, "=", CompareMethod.Text) > 0 Then
+                    arrTemp_line = Split(config_File_Text, "=")
+                    arr_temp = Split(config_File_Text, "=")
 
                     If UBound(arr_temp) = 1 Then
                         If User_Update_File_Check(arrTemp_line(0)) = True Then

@@ -19,7 +19,7 @@ Module modMain
     Public bDownShow As Boolean
     Public frmVisible As Boolean
     Public Form_Show As Boolean
-    Public User_Cancle As Boolean
+    Public User_Cancel As Boolean
     Public User_System_Time As Integer
     Public i_Connect As Boolean
     Public site_TmpName As String

@@ -136,19 +136,19 @@ Module modOS
 
 
                 g_Get_OSVersion = current_os
-                Dim wbit As String = g_Get_RegValue(HKEY_LOCAL_MACHINE, "Software\Microsoft\Windows NT\CurrentVersion\", _
+                Dim edition As String = g_Get_RegValue(HKEY_LOCAL_MACHINE, "Software\Microsoft\Windows NT\CurrentVersion\", _
                               "EditionID", RegistryValueKind.String)
-                If InStr(1, UCase(wbit), UCase("Business"), CompareMethod.Text) > 0 Then
+                If InStr(1, UCase(edition), UCase("Business"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-BUS"
-                ElseIf InStr(1, UCase(wbit), UCase("Enter"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Enter"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-ENT"
-                ElseIf InStr(1, UCase(wbit), UCase("HomePremium"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("HomePremium"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-HOMP"
-                ElseIf InStr(1, UCase(wbit), UCase("Ultimate"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Ultimate"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-ULT"
-                ElseIf InStr(1, UCase(wbit), UCase("HomeBasic"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("HomeBasic"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-HOMB"
-                ElseIf InStr(1, UCase(wbit), UCase("Starter"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Starter"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-STA"
                 End If
                 sp_info = getOSServicePack()
@@ -166,19 +166,19 @@ Module modOS
                 ' spaces ("Home Premium") where the EditionID branch uses "HomePremium". If
                 ' nothing matches, the result stays "VS" plus the service pack suffix, for example
                 ' "VS-SP2".
-                Dim wbit As String = g_Get_RegValue(HKEY_LOCAL_MACHINE, "Software\Microsoft\Windows NT\CurrentVersion\", _
+                Dim edition As String = g_Get_RegValue(HKEY_LOCAL_MACHINE, "Software\Microsoft\Windows NT\CurrentVersion\", _
                               "ProductName", RegistryValueKind.String)
-                If InStr(1, UCase(wbit), UCase("Business"), CompareMethod.Text) > 0 Then
+                If InStr(1, UCase(edition), UCase("Business"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-BUS64"
-                ElseIf InStr(1, UCase(wbit), UCase("Enter"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Enter"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-ENT64"
-                ElseIf InStr(1, UCase(wbit), UCase("Home Premium"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Home Premium"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-HOMP64"
-                ElseIf InStr(1, UCase(wbit), UCase("Ultimate"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Ultimate"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-ULT64"
-                ElseIf InStr(1, UCase(wbit), UCase("Home Basic"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Home Basic"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-HOMB64"
-                ElseIf InStr(1, UCase(wbit), UCase("Starter"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Starter"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-STA64"
                 End If
                 sp_info = getOSServicePack()
@@ -195,19 +195,19 @@ Module modOS
 
 
                 g_Get_OSVersion = current_os
-                Dim wbit As String = g_Get_RegValue(HKEY_LOCAL_MACHINE, "Software\Microsoft\Windows NT\CurrentVersion\", _
+                Dim edition As String = g_Get_RegValue(HKEY_LOCAL_MACHINE, "Software\Microsoft\Windows NT\CurrentVersion\", _
                                               "EditionID", RegistryValueKind.String)
-                If InStr(1, UCase(wbit), UCase("Professional"), CompareMethod.Text) > 0 Then
+                If InStr(1, UCase(edition), UCase("Professional"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-PRO"
-                ElseIf InStr(1, UCase(wbit), UCase("Enter"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Enter"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-ENT"
-                ElseIf InStr(1, UCase(wbit), UCase("HomePremium"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("HomePremium"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-HOMP"
-                ElseIf InStr(1, UCase(wbit), UCase("Ultimate"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Ultimate"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-ULT"
-                ElseIf InStr(1, UCase(wbit), UCase("HomeBasic"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("HomeBasic"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-HOMB"
-                ElseIf InStr(1, UCase(wbit), UCase("Starter"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Starter"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-STA"
                 End If
                 sp_info = getOSServicePack()
@@ -226,19 +226,19 @@ Module modOS
                 ' Like the Vista 64-bit branch, this reads ProductName, so spaced keywords are
                 ' used. With no match the result is "W7" plus the suffix, for example "W7-SP1". A
                 ' match gives forms like "W7-HOMP64-SP1".
-                Dim wbit As String = g_Get_RegValue(HKEY_LOCAL_MACHINE, "Software\Microsoft\Windows NT\CurrentVersion\", _
+                Dim edition As String = g_Get_RegValue(HKEY_LOCAL_MACHINE, "Software\Microsoft\Windows NT\CurrentVersion\", _
                                              "ProductName", RegistryValueKind.String)
-                If InStr(1, UCase(wbit), UCase("Professional"), CompareMethod.Text) > 0 Then
+                If InStr(1, UCase(edition), UCase("Professional"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-PRO64"
-                ElseIf InStr(1, UCase(wbit), UCase("Enter"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Enter"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-ENT64"
-                ElseIf InStr(1, UCase(wbit), UCase("Home Premium"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Home Premium"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-HOMP64"
-                ElseIf InStr(1, UCase(wbit), UCase("Ultimate"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Ultimate"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-ULT64"
-                ElseIf InStr(1, UCase(wbit), UCase("Home Basic"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Home Basic"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-HOMB64"
-                ElseIf InStr(1, UCase(wbit), UCase("Starter"), CompareMethod.Text) > 0 Then
+                ElseIf InStr(1, UCase(edition), UCase("Starter"), CompareMethod.Text) > 0 Then
                     g_Get_OSVersion = current_os & "-STA64"
                 End If
                 sp_info = getOSServicePack()
@@ -551,16 +551,16 @@ Module modOS
         getManufacturer = man
     End Function
     Function g_Get_WindowsDir() As String
-        Dim windr As ManagementObject
+        Dim winOS As ManagementObject
         Dim WindowsSearch As New System.Management. _
             ManagementObjectSearcher("SELECT * FROM Win32_OperatingSystem")
-        Dim winSLotdir As String = ""
+        Dim winDir As String = ""
         ' As with getManufacturer, the last instance wins and no instance gives an empty string.
-        For Each windr In WindowsSearch.Get
+        For Each winOS In WindowsSearch.Get
             ' Trim removes surrounding blanks from the WMI value.
-            winSLotdir = Trim(windr("windowsdirectory").ToString)
+            winDir = Trim(winOS("windowsdirectory").ToString)
         Next
-        g_Get_WindowsDir = winSLotdir
+        g_Get_WindowsDir = winDir
     End Function
 
     Function g_Get_ProgramDir() As String

@@ -67,10 +67,10 @@ Module modRegistryAPI
       lRegResult = RegOpenKey(hKey, strPath, keyhand)
       If lRegResult = 0 Then
         ' This query only decides whether the value is readable from this key. lDataBufSize is
-        ' passed ByRef and its result sizes the buffer at GETVallue.
+        ' passed ByRef and its result sizes the buffer at GETValue.
         lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
 
-        If lResult = 0 Then GoTo GETVallue
+        If lResult = 0 Then GoTo GETValue
         RegCloseKey(keyhand)
       Else
         GoTo RegResult4
@@ -97,7 +97,7 @@ RegResult4:
         GoTo RegResult9
       End If
     End If
-GETVallue:
+GETValue:
     ' The buffer is padded to the size left in lDataBufSize. The text is cut at the first null, so
     ' a stored "abc" comes back as "abc" without padding.
     Dim MYDATA As String = StrDup(lDataBufSize, " ")
@@ -139,7 +139,7 @@ RegResult9:
       If lRegResult = 0 Then
         lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
 
-        If lResult = 0 Then GoTo GETVallue
+        If lResult = 0 Then GoTo GETValue
         RegCloseKey(keyhand)
       Else
         GoTo RegResult4
@@ -164,7 +164,7 @@ RegResult4:
         GoTo RegResult9
       End If
     End If
-GETVallue:
+GETValue:
     Dim MYDATA As String = Space(lDataBufSize)
     lValueType = 0
     lResult = RegQueryValueEx(keyhand, strValue, 0, lValueType, MYDATA, lDataBufSize)
@@ -239,7 +239,7 @@ RegResult9:
       lRegResult = RegOpenKey(hKey, strPath, keyhand)
       If lRegResult = 0 Then
         lResult = RegQueryValueEx(keyhand, strValue, 0, datatype, Space(lDataBufSize), lDataBufSize)
-        If lResult = 0 Then GoTo GETVallue
+        If lResult = 0 Then GoTo GETValue
         RegCloseKey(keyhand)
       Else
         GoTo RegResult2
@@ -264,7 +264,7 @@ RegResult2:
         GoTo RegResult9
       End If
     End If
-GETVallue:
+GETValue:
     ' Only REG_MULTI_SZ values are read. Any other type returns "".
     If datatype = REG_MULTI_SZ Then
       strBuf = Space(lDataBufSize)
@@ -297,7 +297,7 @@ RegResult9:
       If lngResult = 0 Then
         myregres = RegQueryValueEx(keyhand, strValueName, 0, datatype, Space(lDataBufSize), lDataBufSize)
 
-        If myregres = 0 Then GoTo GETVallue
+        If myregres = 0 Then GoTo GETValue
         RegCloseKey(keyhand)
       Else
         GoTo RegResult3
@@ -322,7 +322,7 @@ RegResult3:
         GoTo RegResult7
       End If
     End If
-GETVallue:
+GETValue:
     ' Reset to 4 bytes, the size of a DWORD, because the earlier query may have changed this
     ' value.
     lDataBufSize = 4

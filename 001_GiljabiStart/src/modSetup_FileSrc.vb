@@ -51,7 +51,7 @@ Module modSetup_FileSrc
   Function Get_SetupFile_CDSrc(ByRef parId As String) As String
     Dim strLocation As String
     Dim strTemp As String
-    Dim ostrImate As String
+    Dim strName As String
     Dim onodeS As System.Xml.XmlNodeList
     Dim onode As System.Xml.XmlNode
     Dim onodelist
@@ -83,8 +83,8 @@ Module modSetup_FileSrc
       For Each oSetupSwNode In onodeS
         oNewCdNode = oSetupSwNode.ParentNode
         oselectsinglenode = oNewCdNode.SelectSingleNode(".//NAME")
-        ostrImate = oselectsinglenode.InnerText
-        If UCase(ostrImate) = UCase(item_ids(2)) Then 'TEST 로 아이들이 있으면
+        strName = oselectsinglenode.InnerText
+        If UCase(strName) = UCase(item_ids(2)) Then 'TEST 로 아이들이 있으면
           oselectsinglenode = oNewCdNode.SelectSingleNode(".//OS/SETUP")
           strLocation = UCase(oselectsinglenode.Attributes.GetNamedItem("LOCATION").InnerText)
           ' HDD2 is reported as HDD, so callers only see HDD, CD, NETWORK or other LOCATION text.

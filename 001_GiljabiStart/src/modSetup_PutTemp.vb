@@ -58,7 +58,7 @@ Module modSetup_PutTemp
         Dim XmlPRCD_List As Xml.XmlNodeList = Nothing
         Dim XmlPRCDs As Xml.XmlNode
         Dim XmlPRCD As Xml.XmlNode
-        Dim XmlCurrnet As Xml.XmlElement
+        Dim XmlCurrent As Xml.XmlElement
 
         Dim Get_setup_result As String
         Dim Del_setup_result As Object
@@ -71,7 +71,7 @@ Module modSetup_PutTemp
         Dim Setup_Version As String
         Dim CheckData As Boolean
         Dim CheckVerData As Boolean
-        Dim setuppath_lengh As Short
+        Dim setuppath_length As Short
         Dim StrDetects As String
         Dim StrVer As String
         Dim w_Date As String
@@ -80,7 +80,7 @@ Module modSetup_PutTemp
         Dim Itm_file_Buf As String
         Dim Itm_file_Buf2 As String
         Dim Itm_file_Ver As String
-        Dim tmep_node As Xml.XmlNode
+        Dim temp_node As Xml.XmlNode
         Dim devLangNode As Xml.XmlNode
         Dim item_node As Xml.XmlNode
         Dim str_buf_arr() As String
@@ -94,7 +94,7 @@ Module modSetup_PutTemp
         ' No external resources such as a DTD are resolved while loading.
         XmlDoc.XmlResolver = Nothing
         XmlDoc.Load(parFile)
-        XmlCurrnet = XmlDoc.DocumentElement
+        XmlCurrent = XmlDoc.DocumentElement
         Up_Class_Add = ""
         Select Case parCheck
             Case "1"
@@ -108,15 +108,15 @@ Module modSetup_PutTemp
                 Up_Class_Add = "W"
         End Select
         For Each XmlPRCDs In XmlPRCD_List
-            XmlCurrnet = XmlPRCDs
+            XmlCurrent = XmlPRCDs
             ' Reassigning the list variable does not change the outer loop, because For Each took
             ' its enumerator when the loop started. The outer pass still walks every list element.
-            XmlPRCD_List = XmlCurrnet.SelectNodes(".//SETUP_SW")
+            XmlPRCD_List = XmlCurrent.SelectNodes(".//SETUP_SW")
             For Each XmlPRCD In XmlPRCD_List
                 Get_setup_result = "" : strExcepID = "" : setupName = "" : StrDetects = ""
                 SetupPath = XmlPRCD.InnerText
-                tmep_node = XmlPRCD.ParentNode
-                devLangNode = tmep_node.SelectSingleNode(".//OS/SETUP")
+                temp_node = XmlPRCD.ParentNode
+                devLangNode = temp_node.SelectSingleNode(".//OS/SETUP")
                 Get_setup_result = devLangNode.Attributes.GetNamedItem("EXISTS").InnerText
                 ' TempCd_Arr is cleared for each package. New_TempFile_Set reads it directly, so
                 ' it must hold a complete record when that call is made.
@@ -126,12 +126,12 @@ Module modSetup_PutTemp
                 ' Only packages with EXISTS "1" and a non-empty LOCATION other than NETWORK are
                 ' considered. LOCATION is compared trimmed and upper-cased.
                 If Get_setup_result = "1" And strExcepID <> "NETWORK" And strExcepID <> "" Then
-                    devLangNode = tmep_node.SelectSingleNode(".//NAME")
+                    devLangNode = temp_node.SelectSingleNode(".//NAME")
                     setupName = devLangNode.InnerText
                     ' The loop variable is reused here for the DETECT node, but the next iteration
                     ' still takes the next SETUP_SW from the enumerator. Only the first DETECT
                     ' under the package is used.
-                    XmlPRCD = tmep_node.SelectSingleNode(".//DETECTS/DETECT")
+                    XmlPRCD = temp_node.SelectSingleNode(".//DETECTS/DETECT")
                     ' Doubled backslashes are collapsed to one before the id is matched and
                     ' stored.
                     StrDetects = Replace(XmlPRCD.InnerText, "\\", "\", 1, -1, CompareMethod.Text)
@@ -167,7 +167,7 @@ Module modSetup_PutTemp
                     ' Only the driver and software passes set CheckVerData. With parCheck "3" it
                     ' stays False, so the record-building block below is not entered.
                     If parCheck = "1" Or parCheck = "2" Then
-                        item_node = tmep_node.SelectSingleNode(".//OS/VER")
+                        item_node = temp_node.SelectSingleNode(".//OS/VER")
                         StrVer = Trim(item_node.InnerText)
                         ' The package is accepted only when g_Check_VerString(catalogue version,
                         ' best listed version) returns 1. Check_Ver_Put_Temp uses the same test to
@@ -192,7 +192,7 @@ Module modSetup_PutTemp
                         ' PKG1 gives "Audio Pack_D_PKG1".
                         ListId = Replace(devLangNode.InnerText, "_", " ", 1, -1, CompareMethod.Text)
                         ListId = Replace(ListId, "'", "", 1, -1, CompareMethod.Text)
-                        CdRKey = tmep_node.Name
+                        CdRKey = temp_node.Name
 
                         Select Case parCheck
                             Case "1"
@@ -221,7 +221,7 @@ Module modSetup_PutTemp
                         ' update records key it on the detect string.
                         Select Case parCheck
                             Case "1"
-                                CdRKey = tmep_node.Name
+                                CdRKey = temp_node.Name
                             Case "2"
                                 CdRKey = StrDetects
                             Case "3"
@@ -233,7 +233,7 @@ Module modSetup_PutTemp
 
                         ' Update entries carry version "0.0".
                         If parCheck = "1" Or parCheck = "2" Then
-                            item_node = tmep_node.SelectSingleNode(".//OS/VER")
+                            item_node = temp_node.SelectSingleNode(".//OS/VER")
                             CdRKey = Trim(item_node.InnerText)
                         Else
                             CdRKey = "0.0"
@@ -249,7 +249,7 @@ Module modSetup_PutTemp
 
                         TempCd_Arr = TempCd_Arr & User_Type & Chr(8) 'comtype 
 
-                        item_node = tmep_node.SelectSingleNode(".//OS/SETUP_TYPE")
+                        item_node = temp_node.SelectSingleNode(".//OS/SETUP_TYPE")
                         CdRKey = Trim(item_node.InnerText)
 
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) 'setuptype
@@ -258,12 +258,12 @@ Module modSetup_PutTemp
                         If CdRKey = "1" Or CdRKey = "2" Then
                             CdRKey = "0"
                         Else
-                            item_node = tmep_node.SelectSingleNode(".//OS/SETUP")
+                            item_node = temp_node.SelectSingleNode(".//OS/SETUP")
                             CdRKey = Trim(item_node.InnerText)
                             CdRKey = Replace(CdRKey, "\\", "\", 1, -1, CompareMethod.Text)
                         End If
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) 'setupinf
-                        item_node = tmep_node.SelectSingleNode(".//OS/SETUP")
+                        item_node = temp_node.SelectSingleNode(".//OS/SETUP")
 
                         CdRKey = Trim(item_node.Attributes.GetNamedItem("SILENT").InnerText)
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) 'silent
@@ -303,7 +303,7 @@ Module modSetup_PutTemp
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) 'filekey
                         CdRKey = setupName
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) 'reasontitle
-                        item_node = tmep_node.SelectSingleNode(".//DESC")
+                        item_node = temp_node.SelectSingleNode(".//DESC")
                         CdRKey = Trim(item_node.InnerText)
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) 'reasondesc_new
                         CdRKey = ""
@@ -316,7 +316,7 @@ Module modSetup_PutTemp
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) '3 'before_str
                         CdRKey = "0"
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) '4 'before_value
-                        item_node = tmep_node.SelectSingleNode(".//OS/INSTALL_SW")
+                        item_node = temp_node.SelectSingleNode(".//OS/INSTALL_SW")
                         CdRKey = Trim(item_node.Attributes.GetNamedItem("CONDITION").InnerText)
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) '5 'install_con
                         ' Only reg and file add fields 34 and 35; any other condition leaves the
@@ -369,14 +369,14 @@ Module modSetup_PutTemp
 
                                 End If
                         End Select
-                        item_node = tmep_node.SelectSingleNode(".//OS/DEL_SW")
+                        item_node = temp_node.SelectSingleNode(".//OS/DEL_SW")
 
                         CdRKey = Trim(item_node.Attributes.GetNamedItem("CONDITION").InnerText)
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) '8 'uninstall_con
                         CdRKey = Trim(item_node.InnerText)
                         CdRKey = Replace(CdRKey, "\\", "\", 1, -1, CompareMethod.Text)
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) '9 'uninstall_str
-                        item_node = tmep_node.SelectSingleNode(".//OS/SETUP")
+                        item_node = temp_node.SelectSingleNode(".//OS/SETUP")
                         CdRKey = Trim(item_node.Attributes.GetNamedItem("FIND").InnerText)
                         TempCd_Arr = TempCd_Arr & CdRKey & Chr(8) '10 'excep
                         CdRKey = "0"
@@ -395,11 +395,11 @@ Check_Detect_END:
             Next
         Next
         XmlDoc = Nothing
-        XmlCurrnet = Nothing
+        XmlCurrent = Nothing
         XmlPRCD_List = Nothing
         XmlPRCDs = Nothing
         XmlPRCD = Nothing
-        tmep_node = Nothing
+        temp_node = Nothing
         devLangNode = Nothing
         item_node = Nothing
 
@@ -416,7 +416,7 @@ Check_Detect_END:
         Dim Xml_user_attribute As Xml.XmlAttribute
         Dim Xml_user_tmp As Xml.XmlNode
         Dim Xml_user_arr As Object
-        Dim XmlCurrnet As Xml.XmlElement
+        Dim XmlCurrent As Xml.XmlElement
         Dim arr() As String
 
         On Error GoTo LoadError
@@ -432,12 +432,12 @@ Check_Detect_END:
         XmlDoc.XmlResolver = Nothing
         XmlDoc.Load(Inst_Path_V_User & "up_temp.xml")
 
-        XmlCurrnet = XmlDoc.DocumentElement
+        XmlCurrent = XmlDoc.DocumentElement
         Xml_user_tmp = XmlDoc.CreateNode(Xml.XmlNodeType.Element, "user_update", "")
 
 
         Xml_user_tmp.InnerText = ""
-        XmlCurrnet.AppendChild(Xml_user_tmp)
+        XmlCurrent.AppendChild(Xml_user_tmp)
         Xml_user_attribute = XmlDoc.CreateAttribute("up_sn")
         Xml_user_attribute.InnerText = arr(0)
         Xml_user_tmp.Attributes.SetNamedItem(Xml_user_attribute)
@@ -580,7 +580,7 @@ Check_Detect_END:
 ' Reached both after the save and on any error; an error before Save leaves the file unchanged.
 LoadError:
         XmlDoc = Nothing
-        XmlCurrnet = Nothing
+        XmlCurrent = Nothing
         Xml_list_tmp = Nothing
         Xml_user_list = Nothing
         Xml_user_tmp = Nothing
@@ -598,9 +598,9 @@ LoadError:
         Dim Xml_list_tmp As Object
         Dim Xml_user_list As Xml.XmlNode
         Dim Xml_up_setupname As String
-        Dim XmlCurrnet As Xml.XmlElement
+        Dim XmlCurrent As Xml.XmlElement
 
-        Dim DetectFiled As String
+        Dim DetectField As String
         Dim strDriver_type As String
         Dim detect_Str As String
         Dim setupCond As String
@@ -611,16 +611,16 @@ LoadError:
         XmlDoc.XmlResolver = Nothing
         XmlDoc.Load(Inst_Path_V_User & "up_temp.xml")
 
-        XmlCurrnet = XmlDoc.DocumentElement
+        XmlCurrent = XmlDoc.DocumentElement
         Xml_list_tmp = XmlDoc.SelectNodes("//user_update")
         For Each Xml_user_list In Xml_list_tmp
             Xml_up_setupname = Xml_user_list.Attributes.GetNamedItem("up_listid").InnerText
-            DetectFiled = ""
+            DetectField = ""
             strDriver_type = ""
             detect_Str = ""
             setupVer = ""
             If Xml_up_setupname <> "" Then
-                DetectFiled = Trim(Xml_user_list.Attributes.GetNamedItem("up_typevds").InnerText)
+                DetectField = Trim(Xml_user_list.Attributes.GetNamedItem("up_typevds").InnerText)
                 setupVer = Trim(Xml_user_list.Attributes.GetNamedItem("up_typever").InnerText)
                 strDriver_type = Trim(Xml_user_list.Attributes.GetNamedItem("up_type").InnerText)
                 '--------------lang
@@ -659,12 +659,12 @@ LoadError:
                             ' For drivers, the detect string need only occur inside up_typevds,
                             ' which can list several ids. Other classes need the whole field to
                             ' match, ignoring case.
-                            If InStr(1, UCase(DetectFiled), UCase(parDetect), CompareMethod.Binary) > 0 Then
+                            If InStr(1, UCase(DetectField), UCase(parDetect), CompareMethod.Binary) > 0 Then
                                 Check_Detect_Put_Temp = True
                                 Exit Function
                             End If
                         Else
-                            If UCase(DetectFiled) = UCase(parDetect) Then
+                            If UCase(DetectField) = UCase(parDetect) Then
                                 Check_Detect_Put_Temp = True
                                 Exit Function
                             End If
@@ -675,7 +675,7 @@ LoadError:
         Next
 LoadError:
         XmlDoc = Nothing
-        XmlCurrnet = Nothing
+        XmlCurrent = Nothing
         Xml_list_tmp = Nothing
         Xml_user_list = Nothing
 
@@ -690,9 +690,9 @@ LoadError:
         Dim Xml_list_tmp As Object
         Dim Xml_user_list As Xml.XmlNode
         Dim Xml_up_setupname As String
-        Dim XmlCurrnet As Xml.XmlElement
+        Dim XmlCurrent As Xml.XmlElement
 
-        Dim DetectFiled As String
+        Dim DetectField As String
         Dim strDriver_type As String
         Dim Returnver As String
         Dim Setuplang As String
@@ -705,16 +705,16 @@ LoadError:
         XmlDoc.XmlResolver = Nothing
         XmlDoc.Load(Inst_Path_V_User & "up_temp.xml")
         Returnver = ""
-        XmlCurrnet = XmlDoc.DocumentElement
+        XmlCurrent = XmlDoc.DocumentElement
         Xml_list_tmp = XmlDoc.SelectNodes("//user_update")
         For Each Xml_user_list In Xml_list_tmp
             Xml_up_setupname = Xml_user_list.Attributes.GetNamedItem("up_listid").InnerText
-            DetectFiled = ""
+            DetectField = ""
             strDriver_type = ""
             detect_Str = ""
             setupVer = ""
             If Xml_up_setupname <> "" Then
-                DetectFiled = Trim(Xml_user_list.Attributes.GetNamedItem("up_typevds").InnerText)
+                DetectField = Trim(Xml_user_list.Attributes.GetNamedItem("up_typevds").InnerText)
                 setupVer = Trim(Xml_user_list.Attributes.GetNamedItem("up_typever").InnerText)
                 strDriver_type = Trim(Xml_user_list.Attributes.GetNamedItem("up_type").InnerText)
                 '--------------lang
@@ -745,7 +745,7 @@ LoadError:
                     InStr(1, UCase(Xml_user_list.Attributes.GetNamedItem("up_comtype").InnerText), UCase(User_Type), CompareMethod.Binary) > 0 Then
                     If UCase(Trim(parCheck)) = UCase(Trim(strDriver_type)) Then
                         If UCase(Trim(parCheck)) = "D" Then
-                            If InStr(1, UCase(DetectFiled), UCase(parDetect), CompareMethod.Binary) > 0 Then
+                            If InStr(1, UCase(DetectField), UCase(parDetect), CompareMethod.Binary) > 0 Then
                                 If Returnver = "" Then
                                     Returnver = setupVer
                                 Else
@@ -758,7 +758,7 @@ LoadError:
                                 End If
                             End If
                         Else
-                            If UCase(Trim(DetectFiled)) = UCase(Trim(parDetect)) Then
+                            If UCase(Trim(DetectField)) = UCase(Trim(parDetect)) Then
                                 If Returnver = "" Then
                                     Returnver = setupVer
                                 Else
@@ -783,7 +783,7 @@ LoadError:
 
 LoadError:
         XmlDoc = Nothing
-        XmlCurrnet = Nothing
+        XmlCurrent = Nothing
         Xml_list_tmp = Nothing
         Xml_user_list = Nothing
 
@@ -798,7 +798,7 @@ LoadError:
         Dim Xml_list_tmp As Object
         Dim Xml_user_list As Xml.XmlNode
         Dim XmlDoc As New Xml.XmlDocument
-        Dim XmlCurrnet As Xml.XmlElement
+        Dim XmlCurrent As Xml.XmlElement
         Dim str_buf As String
         Dim str_arr As Object
         Dim strarr_buf As String
@@ -871,7 +871,7 @@ LoadError:
         End If
 
         XmlDoc = Nothing
-        XmlCurrnet = Nothing
+        XmlCurrent = Nothing
         Xml_list_tmp = Nothing
         Xml_user_list = Nothing
         str_arr = Nothing
@@ -889,7 +889,7 @@ LoadError:
         Dim Xml_list_tmp As Object
         Dim Xml_user_list As Xml.XmlNode
         Dim XmlDoc As New Xml.XmlDocument
-        Dim XmlCurrnet As Xml.XmlElement
+        Dim XmlCurrent As Xml.XmlElement
         Dim str_buf As String
         Dim str_buf_Last As String
         Dim strarr_buf As String
@@ -967,7 +967,7 @@ LoadError:
             Get_Up_Priority = "2"
         End If
         XmlDoc = Nothing
-        XmlCurrnet = Nothing
+        XmlCurrent = Nothing
         Xml_list_tmp = Nothing
         Xml_user_list = Nothing
         str_arr = Nothing
@@ -987,12 +987,12 @@ LoadError:
         Dim Xml_list_tmp As Object
         Dim Xml_user_list As System.Xml.XmlNode
         Dim Xml_up_setupname As String
-        Dim XmlCurrnet As Xml.XmlElement
+        Dim XmlCurrent As Xml.XmlElement
         Check_Temp_List = False
         On Error GoTo LoadError
         XmlDoc.XmlResolver = Nothing
         XmlDoc.Load(Inst_Path_V_User & "up_temp.xml")
-        XmlCurrnet = XmlDoc.DocumentElement
+        XmlCurrent = XmlDoc.DocumentElement
         Xml_list_tmp = XmlDoc.SelectNodes("//user_update")
 
         For Each Xml_user_list In Xml_list_tmp
@@ -1004,7 +1004,7 @@ LoadError:
         Next
 LoadError:
         XmlDoc = Nothing
-        XmlCurrnet = Nothing
+        XmlCurrent = Nothing
         Xml_list_tmp = Nothing
         Xml_user_list = Nothing
 

@@ -55,80 +55,80 @@ Module modTrans
     ''' </summary>
     Public Sub Trans_FormW(ByRef frmName As System.Windows.Forms.Form, ByRef trans_Color As Object, ByRef wiSize As Short, ByRef heSize As Short)
         Dim Region As Object
-        Dim myB As New Bitmap(frmName.BackgroundImage)
-        Dim NovR As Short, NovS As Short
+        Dim bmp As New Bitmap(frmName.BackgroundImage)
+        Dim pixelX As Short, pixelY As Short
         Dim c As Color
 
         ' Starts from the full rectangle. Each matched pixel is removed with RGN_DIFF, so CurRgn
         ' ends as the shaped outline.
         CurRgn = CreateRectRgn(0, 0, wiSize, heSize)
         'top
-        For NovS = 0 To 6
-            For NovR = 0 To 6
-                c = myB.GetPixel(NovR, NovS)
+        For pixelY = 0 To 6
+            For pixelX = 0 To 6
+                c = bmp.GetPixel(pixelX, pixelY)
                 If (c.R = Color.Fuchsia.R) And (c.G = Color.Fuchsia.G) And (c.B = Color.Fuchsia.B) Then
-                    TempRgn = CreateRectRgn(NovR, NovS, NovR + 1, NovS + 1)
+                    TempRgn = CreateRectRgn(pixelX, pixelY, pixelX + 1, pixelY + 1)
                     Region = CombineRgn(CurRgn, CurRgn, TempRgn, RGN_DIFF)
                     ' CombineRgn writes the result into CurRgn, so the one-pixel region can be
                     ' freed at once instead of leaking one GDI object per pixel.
                     DeleteObject(TempRgn)
                 End If
             Next
-            NovR = 0
+            pixelX = 0
         Next
         'Bottom
-        NovR = 0
+        pixelX = 0
         ' The corner blocks differ in size: top-left is 7x7, bottom-left 7 wide by 6 high,
         ' top-right 6 wide by 7 high, bottom-right 6x6. With heSize 200 the bottom rows are 194 to
         ' 199.
-        NovS = heSize - 6
+        pixelY = heSize - 6
 
         Dim c1 As Color
-        While NovS < heSize
-            For NovR = 0 To 6
-                c1 = myB.GetPixel(NovR, NovS)
+        While pixelY < heSize
+            For pixelX = 0 To 6
+                c1 = bmp.GetPixel(pixelX, pixelY)
                 If (c1.R = Color.Fuchsia.R) And (c1.G = Color.Fuchsia.G) And (c1.B = Color.Fuchsia.B) Then
-                    TempRgn = CreateRectRgn(NovR, NovS, NovR + 1, NovS + 1)
+                    TempRgn = CreateRectRgn(pixelX, pixelY, pixelX + 1, pixelY + 1)
                     Region = CombineRgn(CurRgn, CurRgn, TempRgn, RGN_DIFF)
                     DeleteObject(TempRgn)
                 End If
             Next
-            NovS = NovS + 1
-            NovR = 0
+            pixelY = pixelY + 1
+            pixelX = 0
         End While
         'top-right
-        NovR = wiSize - 6
-        NovS = 0
+        pixelX = wiSize - 6
+        pixelY = 0
         Dim c2 As Color
-        While NovS <= 6
-            For NovR = wiSize - 6 To wiSize - 1
-                c2 = myB.GetPixel(NovR, NovS)
+        While pixelY <= 6
+            For pixelX = wiSize - 6 To wiSize - 1
+                c2 = bmp.GetPixel(pixelX, pixelY)
                 If (c2.R = Color.Fuchsia.R) And (c2.G = Color.Fuchsia.G) And (c2.B = Color.Fuchsia.B) Then
-                    TempRgn = CreateRectRgn(NovR, NovS, NovR + 1, NovS + 1)
+                    TempRgn = CreateRectRgn(pixelX, pixelY, pixelX + 1, pixelY + 1)
                     Region = CombineRgn(CurRgn, CurRgn, TempRgn, RGN_DIFF)
                     DeleteObject(TempRgn)
                 End If
             Next
-            NovS = NovS + 1
-            NovR = wiSize - 6
+            pixelY = pixelY + 1
+            pixelX = wiSize - 6
         End While
         'Bottom-right
-        NovR = wiSize - 6
-        NovS = heSize - 6
+        pixelX = wiSize - 6
+        pixelY = heSize - 6
         Dim c3 As Color
-        While NovS < heSize
-            For NovR = wiSize - 6 To wiSize - 1
-                c3 = myB.GetPixel(NovR, NovS)
+        While pixelY < heSize
+            For pixelX = wiSize - 6 To wiSize - 1
+                c3 = bmp.GetPixel(pixelX, pixelY)
                 If (c3.R = Color.Fuchsia.R) And (c3.G = Color.Fuchsia.G) And (c3.B = Color.Fuchsia.B) Then
-                    TempRgn = CreateRectRgn(NovR, NovS, NovR + 1, NovS + 1)
+                    TempRgn = CreateRectRgn(pixelX, pixelY, pixelX + 1, pixelY + 1)
                     Region = CombineRgn(CurRgn, CurRgn, TempRgn, RGN_DIFF)
                     DeleteObject(TempRgn)
                 End If
             Next
-            NovS = NovS + 1
-            NovR = wiSize - 6
+            pixelY = pixelY + 1
+            pixelX = wiSize - 6
         End While
-        myB.Dispose()
+        bmp.Dispose()
 
         ' On success the window takes ownership of CurRgn, so it must not be deleted afterwards.
         ' True makes the window repaint with the new shape.

@@ -11,19 +11,19 @@ Module mod_Priority
   Function UpPriority(ByRef parId As String) As String
     Dim xmlNode As Xml.XmlNode '//xmlnode
     Dim xmlNodeChk As Object '//xmlnodelist
-    Dim xlnEle As Xml.XmlElement '//xmlele
+    Dim xmlEle As Xml.XmlElement '//xmlele
     Dim UupPriority As String
-    Dim xlnDoc As New Xml.XmlDocument
-    xlnDoc.Load(Inst_Path_V_User & "up_down_tmp.xml") '//xml 파일 로드할 xml파일 선언
-    xlnEle = xlnDoc.DocumentElement '//xml 파일 정보 ele에 담기
+    Dim xmlDoc As New Xml.XmlDocument
+    xmlDoc.Load(Inst_Path_V_User & "up_down_tmp.xml") '//xml 파일 로드할 xml파일 선언
+    xmlEle = xmlDoc.DocumentElement '//xml 파일 정보 ele에 담기
     UupPriority = "0"
-    xmlNode = xlnDoc.SelectSingleNode("//user_update [@up_listid='" & parId & "']") '//해당 id 검색
+    xmlNode = xmlDoc.SelectSingleNode("//user_update [@up_listid='" & parId & "']") '//해당 id 검색
     If xmlNode Is Nothing Then
     Else
       UupPriority = Trim(xmlNode.Attributes.GetNamedItem("up_priority").Value)
     End If
-    xlnDoc = Nothing
-    xlnEle = Nothing
+    xmlDoc = Nothing
+    xmlEle = Nothing
     xmlNodeChk = Nothing
     xmlNode = Nothing
     Return UupPriority

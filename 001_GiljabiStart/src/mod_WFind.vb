@@ -7,11 +7,11 @@ Module mod_WFind
     Dim Item_id As String
     Dim xmlNode As Xml.XmlNode '//xmlnode
     Dim xmlNodeChk As Object '//xmlnodelist
-    Dim xlnEle As Xml.XmlElement '//xmlele
-    Dim xlnDoc As New Xml.XmlDocument
-    xlnDoc.Load(Inst_Path_V_User & "up_list_1.xml") '//xml 파일 로드할 xml파일 선언
-    xlnEle = xlnDoc.DocumentElement '//xml 파일 정보 ele에 담기
-    xmlNodeChk = xlnDoc.SelectNodes("//item") '//해당 id 검색
+    Dim xmlEle As Xml.XmlElement '//xmlele
+    Dim xmlDoc As New Xml.XmlDocument
+    xmlDoc.Load(Inst_Path_V_User & "up_list_1.xml") '//xml 파일 로드할 xml파일 선언
+    xmlEle = xmlDoc.DocumentElement '//xml 파일 정보 ele에 담기
+    xmlNodeChk = xmlDoc.SelectNodes("//item") '//해당 id 검색
     For Each xmlNode In xmlNodeChk
       Item_id = xmlNode.Attributes.GetNamedItem("id").InnerText
       Item_ctl_1 = xmlNode.Attributes.GetNamedItem("detect").InnerText '디텍트값
@@ -30,8 +30,8 @@ Module mod_WFind
         Exit For
       End If
     Next
-    xlnDoc = Nothing
-    xlnEle = Nothing
+    xmlDoc = Nothing
+    xmlEle = Nothing
     xmlNodeChk = Nothing
     xmlNode = Nothing
   End Function

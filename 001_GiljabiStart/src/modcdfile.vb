@@ -77,7 +77,7 @@ Module modcdfile
 
       Dim go_detect As Boolean
       Dim CompareResult As Boolean
-      Dim tmp___snap As String
+      Dim pool_Folder As String
       Dim tmp_detectList As String
 
       Dim CD_File_Path_hdd2_div As String
@@ -95,13 +95,13 @@ Module modcdfile
       User_CD_SetupFile = ""
       User_CD_SetupType = ""
       If UCase(modOS.g_Get_UserSelectedLanguage) = UCase("Korean") Then
-         tmp___snap = "html\pool\kor"
+         pool_Folder = "html\pool\kor"
       Else
-         tmp___snap = "html\pool\eng"
+         pool_Folder = "html\pool\eng"
       End If
 
       If UCase(parStr) = UCase("D") Then
-         XmlDocument.Load(String.Concat(modMain.Inst_Path, tmp___snap, "\", "DRIVERpool.xml"))
+         XmlDocument.Load(String.Concat(modMain.Inst_Path, pool_Folder, "\", "DRIVERpool.xml"))
          tmp_ver = "0"
          ' The pool's CD VER stays "0" when the node or attribute is missing; it is the floor the
          ' live catalogue must reach.
@@ -119,7 +119,7 @@ Module modcdfile
          ' The "W" path ends here and never reaches the live catalogue.
          Exit Function
       Else
-         XmlDocument.Load(String.Concat(modMain.Inst_Path, tmp___snap, "\", "softwarepool.xml"))
+         XmlDocument.Load(String.Concat(modMain.Inst_Path, pool_Folder, "\", "softwarepool.xml"))
          tmp_ver = "0"
          xmlNod_Softver = XmlDocument.SelectSingleNode("/SOFTWARE_LIST/CD")
          If xmlNod_Softver Is Nothing Then
@@ -868,7 +868,7 @@ tmp_exit:
    ''' </summary>
    Public Function live_VerString_Check(ver_Src As String, ver_Tar As String) As Integer
       On Error GoTo tmp_exit
-      Dim ver_Divine_point As Integer
+      Dim ver_Divide_point As Integer
       Dim Src_ver_value As String
       Dim Tar_ver_value As String
       Dim j As Integer
@@ -958,14 +958,14 @@ tmp_exit:
             If UBound(tmp_Src_1) = UBound(tmp_Tar_1) Then
                Exit Do
             ElseIf UBound(tmp_Src_1) > UBound(tmp_Tar_1) Then
-               ver_Divine_point = UBound(tmp_Src_1) - UBound(tmp_Tar_1)
-               For k = 0 To ver_Divine_point - 1
+               ver_Divide_point = UBound(tmp_Src_1) - UBound(tmp_Tar_1)
+               For k = 0 To ver_Divide_point - 1
                   ver_Tar += ".0"
                Next
 
             Else
-               ver_Divine_point = UBound(tmp_Tar_1) - UBound(tmp_Src_1)
-               For k = 0 To ver_Divine_point - 1
+               ver_Divide_point = UBound(tmp_Tar_1) - UBound(tmp_Src_1)
+               For k = 0 To ver_Divide_point - 1
                   ver_Src += ".0"
                Next
             End If

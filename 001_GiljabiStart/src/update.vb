@@ -330,20 +330,20 @@ Module update
         Dim xmlNodeList, down_xml_NodeList As Object
         Dim xmlNode, this_xml_Node, down_xml_Nodes As System.Xml.XmlNode
         Dim user_del_xml, down_del_xml, down_parent_xml As System.Xml.XmlNode
-        Dim down_xml_rooot, del_xmlnodeatt As System.Xml.XmlNode
+        Dim down_xml_rootNode, del_xmlnodeatt As System.Xml.XmlNode
         Dim xml_NodeAttr As System.Xml.XmlNamedNodeMap
         Dim down_xml_NodeAttr As System.Xml.XmlAttribute
         Dim this_down_Listid, this_down_type, this_Lang_ID As String
-        Dim this_Up_Vds, After_Ver, CheckGoforword, Down_Ver_Field, Goforward_patch As String
+        Dim this_Up_Vds, After_Ver, CheckGoforward, Down_Ver_Field, Goforward_patch As String
         Dim this_now_Listid, this_now_Type, this_now_Vds, this_DownPath, this_DownFile As String
         Dim Attr_New_Bigo, t_NewStr, t_NewValue As String
         Dim RegVal As String
         Dim Bigo_SP() As String
         Dim User_Vds() As String
-        Dim User_Vected_Device As Object
+        Dim Up_Vds_Arr As Object
         Dim Prod_cnt, i_hwcnt, i_Idx As Short
         Dim this_FileDate As Date
-        Dim goforword_Find As Boolean
+        Dim goforward_Find As Boolean
         Dim Goforward_Patch_Check As Boolean
 
         this_DownFile = ""
@@ -367,7 +367,7 @@ Module update
             After_Ver = ""
             this_now_Vds = ""
             this_now_Type = ""
-            goforword_Find = False
+            goforward_Find = False
 
             If Not this_down_Listid = "" Then
 
@@ -411,11 +411,11 @@ Module update
                     this_down_type = xmlNode.Attributes.GetNamedItem("up_type").Value
                     this_Up_Vds = xmlNode.Attributes.GetNamedItem("up_typevds").Value
                     After_Ver = xmlNode.Attributes.GetNamedItem("up_typever").Value
-                    CheckGoforword = xmlNode.Attributes.GetNamedItem("up_typemodel").Value
+                    CheckGoforward = xmlNode.Attributes.GetNamedItem("up_typemodel").Value
                     Down_Ver_Field = xmlNode.Attributes.GetNamedItem("up_typever_field").Value
                     Goforward_patch = xmlNode.Attributes.GetNamedItem("up_patch").Value
 
-                    If Not CheckGoforword = "" Then
+                    If Not CheckGoforward = "" Then
 
                         Select Case UCase(this_down_type)
                             Case "D"
@@ -428,13 +428,13 @@ Module update
 try_win:
                                     If g_Check_VerString(After_Ver, HwKey_Ver_Array(Prod_cnt)) = 1 Then
                                         If Down_Ver_Field = "0" Then
-                                            goforword_Find = True
+                                            goforward_Find = True
                                             Exit For
                                         ElseIf HwKey_Ver_Array(Prod_cnt) = "0" Then
-                                            goforword_Find = True
+                                            goforward_Find = True
                                             Exit For
                                         ElseIf InStr(1, Down_Ver_Field, HwKey_Ver_Array(Prod_cnt)) > 0 Then
-                                            goforword_Find = True
+                                            goforward_Find = True
                                             Exit For
                                         End If
                                     ElseIf g_Check_VerString(After_Ver, HwKey_Ver_Array(Prod_cnt)) = 0 Then
@@ -443,13 +443,13 @@ try_win:
                                                 Goforward_Patch_Check = True
                                             End If
                                             If Down_Ver_Field = "0" Then
-                                                goforword_Find = True
+                                                goforward_Find = True
                                                 Exit For
                                             ElseIf HwKey_Ver_Array(Prod_cnt) = "0" Then
-                                                goforword_Find = True
+                                                goforward_Find = True
                                                 Exit For
                                             ElseIf InStr(1, Down_Ver_Field, HwKey_Ver_Array(Prod_cnt)) > 0 Then
-                                                goforword_Find = True
+                                                goforward_Find = True
                                                 Exit For
                                             End If
                                         End If
@@ -471,9 +471,9 @@ try_win_pci:
                                         GoTo try_next_xml
                                     End If
                                     User_Vds = Split(this_Up_Vds, ",")
-                                    User_Vected_Device = Split(this_Up_Vds, ",")
+                                    Up_Vds_Arr = Split(this_Up_Vds, ",")
 
-                                    For i_hwcnt = 0 To UBound(User_Vected_Device)
+                                    For i_hwcnt = 0 To UBound(Up_Vds_Arr)
                                         If Not User_Vds(i_hwcnt).Trim = "" Then
                                             If InStr(1, UCase(HwKey_id_Array(Prod_cnt)), UCase(User_Vds(i_hwcnt))) > 0 Then
                                                 Current_VDSKey_Value = UCase(User_Vds(i_hwcnt))
@@ -498,13 +498,13 @@ try_sw_check:
 
                                             If g_Check_VerString(Trim(Bigo_SP(1)), RegVal) > 0 Then
                                                 If Down_Ver_Field = "0" Then
-                                                    goforword_Find = True
+                                                    goforward_Find = True
                                                 End If
                                                 If RegVal = "0" Then
-                                                    goforword_Find = True
+                                                    goforward_Find = True
                                                 End If
                                                 If InStr(1, Down_Ver_Field, RegVal) > 0 Then
-                                                    goforword_Find = True
+                                                    goforward_Find = True
                                                 End If
                                             End If
 
@@ -514,24 +514,24 @@ try_sw_check:
                                                         Goforward_Patch_Check = True
                                                     End If
                                                     If Down_Ver_Field = "0" Then
-                                                        goforword_Find = True
+                                                        goforward_Find = True
                                                     End If
                                                     If RegVal = "0" Then
-                                                        goforword_Find = True
+                                                        goforward_Find = True
                                                     End If
                                                     If InStr(1, Down_Ver_Field, RegVal) > 0 Then
-                                                        goforword_Find = True
+                                                        goforward_Find = True
                                                     End If
                                                 End If
                                             End If
                                         Else
                                             If InStr(1, UCase(t_NewStr), UCase("DeviceType")) > 0 Then
                                                 If Get_Devicetype("1", Trim(t_NewValue)) = False Then
-                                                    goforword_Find = True
+                                                    goforward_Find = True
                                                 End If
                                             Else
                                                 If sw_Install_regKeyFind(Trim(t_NewStr)) = False Then
-                                                    goforword_Find = True
+                                                    goforward_Find = True
                                                 End If
                                             End If
 
@@ -574,10 +574,10 @@ try_sw_check:
                                                                 Goforward_Patch_Check = True
                                                             End If
 
-                                                            goforword_Find = True
+                                                            goforward_Find = True
                                                         End If
                                                     Else
-                                                        goforword_Find = True
+                                                        goforward_Find = True
                                                     End If
                                                 End If
                                             Case UCase("ver"), UCase("date")
@@ -621,13 +621,13 @@ try_sw_check:
                                                     End If
                                                     If g_Check_VerString(Bigo_SP(2), RegVal) = 1 Then
                                                         If Down_Ver_Field = "0" Then
-                                                            goforword_Find = True
+                                                            goforward_Find = True
                                                         End If
                                                         If RegVal = "0" Then
-                                                            goforword_Find = True
+                                                            goforward_Find = True
                                                         End If
                                                         If InStr(1, Down_Ver_Field, RegVal) > 0 Then
-                                                            goforword_Find = True
+                                                            goforward_Find = True
                                                         End If
                                                     End If
 
@@ -637,13 +637,13 @@ try_sw_check:
                                                                 Goforward_Patch_Check = True
                                                             End If
                                                             If Down_Ver_Field = "0" Then
-                                                                goforword_Find = True
+                                                                goforward_Find = True
                                                             End If
                                                             If RegVal = "0" Then
-                                                                goforword_Find = True
+                                                                goforward_Find = True
                                                             End If
                                                             If InStr(1, Down_Ver_Field, RegVal) > 0 Then
-                                                                goforword_Find = True
+                                                                goforward_Find = True
                                                             End If
                                                         End If
                                                     End If
@@ -660,7 +660,7 @@ try_sw_check:
                                 If t_NewStr = "" Then
 
                                     If Check_Install_Patch(Trim(this_Up_Vds)) = False Then
-                                        goforword_Find = True
+                                        goforward_Find = True
                                     End If
 
                                 Else
@@ -670,7 +670,7 @@ try_sw_check:
                         End Select
                     End If
 
-                    If goforword_Find = True Then
+                    If goforward_Find = True Then
                         i_Idx = 0
 
                         this_down_type = xmlNode.Attributes.GetNamedItem("up_type").Value
@@ -822,7 +822,7 @@ try_sw_check:
                                     down_parent_xml = down_del_xml.ParentNode
                                     down_parent_xml.RemoveChild(down_del_xml)
 
-                                    down_xml_rooot = down_xml_Doc.SelectSingleNode("root")
+                                    down_xml_rootNode = down_xml_Doc.SelectSingleNode("root")
                                     del_xmlnodeatt = down_xml_Doc.CreateNode(Xml.XmlNodeType.Element, "user_update", "")
                                     xml_NodeAttr = del_xmlnodeatt.Attributes
                                     For Prod_cnt = 0 To user_del_xml.Attributes.Count - 1
@@ -830,14 +830,14 @@ try_sw_check:
                                         down_xml_NodeAttr.Value = user_del_xml.Attributes(Prod_cnt).Value
                                         xml_NodeAttr.SetNamedItem(down_xml_NodeAttr)
                                     Next
-                                    down_xml_rooot.AppendChild(del_xmlnodeatt)
+                                    down_xml_rootNode.AppendChild(del_xmlnodeatt)
                                 End If
 
                             Case 2
 
                             Case 0
                                 If Before_Status_Check(this_down_Listid, "1") = True Then
-                                    down_xml_rooot = down_xml_Doc.SelectSingleNode("root")
+                                    down_xml_rootNode = down_xml_Doc.SelectSingleNode("root")
                                     del_xmlnodeatt = down_xml_Doc.CreateNode(Xml.XmlNodeType.Element, "user_update", "")
                                     xml_NodeAttr = del_xmlnodeatt.Attributes
                                     For Prod_cnt = 0 To this_xml_Node.Attributes.Count - 1
@@ -845,7 +845,7 @@ try_sw_check:
                                         down_xml_NodeAttr.Value = this_xml_Node.Attributes(Prod_cnt).Value
                                         xml_NodeAttr.SetNamedItem(down_xml_NodeAttr)
                                     Next
-                                    down_xml_rooot.AppendChild(del_xmlnodeatt)
+                                    down_xml_rootNode.AppendChild(del_xmlnodeatt)
                                 End If
 
                         End Select
@@ -882,7 +882,7 @@ Err_Exit_ReDown:
         Dim xmlFileList As Object
         Dim xmlNode As Xml.XmlNode
         Dim User_Vds() As String
-        Dim User_Vected_Device As Object
+        Dim Up_Vds_Arr As Object
         Dim Prod_cnt, i_hwcnt As Short
         Dim exclude_cnt As Integer
         Dim exclude_Check As Integer
@@ -962,9 +962,9 @@ try_win_pci:
                                     End If
 
                                     User_Vds = Split(Goforward_vds, ",")
-                                    User_Vected_Device = Split(Goforward_vds, ",")
+                                    Up_Vds_Arr = Split(Goforward_vds, ",")
 
-                                    For i_hwcnt = 0 To UBound(User_Vected_Device)
+                                    For i_hwcnt = 0 To UBound(Up_Vds_Arr)
                                         If Not User_Vds(i_hwcnt).Trim = "" Then
                                             If InStr(1, UCase(HwKey_id_Array(Prod_cnt)), UCase(User_Vds(i_hwcnt))) > 0 Then
                                                 GoTo try_win
@@ -1842,7 +1842,7 @@ Err_tmp_down_exit:
                             GoTo new_try_next
                         End If
                         before_Sub_SP = Split(before_NewCheck_SP(i), "^!^")
-                        If New_AddBoforeCheck(Trim(beforeBigo_Check(i)), up_listid, this_Type, this_VdsId, before_Sub_SP(0), before_Sub_SP(1), this_before_value, reg_Bigo_Program) = True Then
+                        If New_AddBeforeCheck(Trim(beforeBigo_Check(i)), up_listid, this_Type, this_VdsId, before_Sub_SP(0), before_Sub_SP(1), this_before_value, reg_Bigo_Program) = True Then
                             down_allBigo_check = True
                         Else
                             down_allBigo_check = False
@@ -1882,7 +1882,7 @@ new_try_next:
                             GoTo new_try_or_next
                         End If
                         before_Sub_SP = Split(before_NewCheck_SP(i), "^!^")
-                        If New_AddBoforeCheck(Trim(beforeBigo_Check(i)), up_listid, this_Type, this_VdsId, before_Sub_SP(0), before_Sub_SP(1), this_before_value, reg_Bigo_Program) = True Then
+                        If New_AddBeforeCheck(Trim(beforeBigo_Check(i)), up_listid, this_Type, this_VdsId, before_Sub_SP(0), before_Sub_SP(1), this_before_value, reg_Bigo_Program) = True Then
                             down_allBigo_check = True
                         Else
                             down_allBigo_check = False
@@ -2054,7 +2054,7 @@ new_try_next_xml:
                         GoTo Return_True
                     End If
                     before_NewCheck_SP = Split(this_before_str, "^!^")
-                    If New_AddBoforeCheck(Trim(this_before_con), up_listid, this_Type, this_VdsId, before_NewCheck_SP(0), before_NewCheck_SP(1), this_before_value, reg_Bigo_Program) = True Then
+                    If New_AddBeforeCheck(Trim(this_before_con), up_listid, this_Type, this_VdsId, before_NewCheck_SP(0), before_NewCheck_SP(1), this_before_value, reg_Bigo_Program) = True Then
                         Before_Status_Check = True
                     Else
                         Before_Status_Check = False
@@ -2472,7 +2472,7 @@ new_try_pci:
 
     End Function
 
-    Public Function New_AddBoforeCheck(ByRef par_NCheck As String, ByRef par_NId As String, ByRef par_NType As String, ByRef par_NVds As String, _
+    Public Function New_AddBeforeCheck(ByRef par_NCheck As String, ByRef par_NId As String, ByRef par_NType As String, ByRef par_NVds As String, _
                                        ByRef par_NCon As String, ByRef par_NStr As String, ByRef par_NValue As String, Optional ByRef par_NCurVer As String = "") As Boolean
         Dim first_Check, second_Check As Boolean
         Dim i_con, i_sub, Prod_cnt, i_hw, i_vds As Short
@@ -2691,7 +2691,7 @@ field_try_next:
             End Select
         End If
 
-        New_AddBoforeCheck = this_Check
+        New_AddBeforeCheck = this_Check
 
     End Function
 

@@ -17,7 +17,7 @@ Module user_Msg
     ''' Fills the options dialog from msg_lang.xml under the current language node; frm is
     ''' late-bound, so every control named here must exist on it.
     ''' </summary>
-    Public Sub opt_All_Catpion(ByRef frm As Object)
+    Public Sub opt_All_Caption(ByRef frm As Object)
         Dim icnt As Int16
         Dim i_lang As String
         Dim before_Combo2 As String

@@ -1,4 +1,4 @@
-Module modSilet_Par
+Module modSilent_Par
     ''' <summary>
     ''' Returns True only when an item with this id exists and its fileupchk attribute, written by
     ''' Set_VerBigo_UpdateCheck, is exactly "1".
