@@ -127,64 +127,64 @@ Friend Class frmDownTmp
         '==========================================
         'Initail Setting
         '==========================================
-        Img_Exit.Height = VB6.TwipsToPixelsY(15 * VB6.TwipsPerPixelY)
-        Img_Exit.Left = VB6.TwipsToPixelsX(444 * VB6.TwipsPerPixelX)
-        Img_Exit.Top = VB6.TwipsToPixelsY(14 * VB6.TwipsPerPixelY)
-        Img_Exit.Width = VB6.TwipsToPixelsX(17 * VB6.TwipsPerPixelX)
+        Img_Exit.Height = 15
+        Img_Exit.Left = 444
+        Img_Exit.Top = 14
+        Img_Exit.Width = 17
 
         '==========================================
         'Set img
         '==========================================
-        img_MAni.Width = VB6.TwipsToPixelsX(32 * VB6.TwipsPerPixelX)
-        img_MAni.Height = VB6.TwipsToPixelsY(38 * VB6.TwipsPerPixelY)
-        img_MAni.Top = VB6.TwipsToPixelsY(62 * VB6.TwipsPerPixelY)
-        img_MAni.Left = VB6.TwipsToPixelsX(32 * VB6.TwipsPerPixelX)
+        img_MAni.Width = 32
+        img_MAni.Height = 38
+        img_MAni.Top = 62
+        img_MAni.Left = 32
 
-        lbl_label.Height = VB6.TwipsToPixelsY(12 * VB6.TwipsPerPixelY)
-        lbl_label.Left = VB6.TwipsToPixelsX(96 * VB6.TwipsPerPixelX)
-        lbl_label.Top = VB6.TwipsToPixelsY(60 * VB6.TwipsPerPixelY)
-        lbl_label.Width = VB6.TwipsToPixelsX(343 * VB6.TwipsPerPixelX)
+        lbl_label.Height = 12
+        lbl_label.Left = 96
+        lbl_label.Top = 60
+        lbl_label.Width = 343
 
-        Title_List.Height = VB6.TwipsToPixelsY(92 * VB6.TwipsPerPixelY)
-        Title_List.Left = VB6.TwipsToPixelsX(17 * VB6.TwipsPerPixelX)
-        Title_List.Top = VB6.TwipsToPixelsY(110 * VB6.TwipsPerPixelY)
-        Title_List.Width = VB6.TwipsToPixelsX(438 * VB6.TwipsPerPixelX)
+        Title_List.Height = 92
+        Title_List.Left = 17
+        Title_List.Top = 110
+        Title_List.Width = 438
 
-        lbl_downPro.Height = VB6.TwipsToPixelsY(12 * VB6.TwipsPerPixelY)
-        lbl_downPro.Left = VB6.TwipsToPixelsX(24 * VB6.TwipsPerPixelX)
-        lbl_downPro.Top = VB6.TwipsToPixelsY(216 * VB6.TwipsPerPixelY)
-        lbl_downPro.Width = VB6.TwipsToPixelsX(240 * VB6.TwipsPerPixelX)
+        lbl_downPro.Height = 12
+        lbl_downPro.Left = 24
+        lbl_downPro.Top = 216
+        lbl_downPro.Width = 240
 
-        lbl_RemainTime.Height = VB6.TwipsToPixelsY(12 * VB6.TwipsPerPixelY)
-        lbl_RemainTime.Left = VB6.TwipsToPixelsX(299 * VB6.TwipsPerPixelX)
-        lbl_RemainTime.Top = VB6.TwipsToPixelsY(216 * VB6.TwipsPerPixelY)
-        lbl_RemainTime.Width = VB6.TwipsToPixelsX(150 * VB6.TwipsPerPixelX)
+        lbl_RemainTime.Height = 12
+        lbl_RemainTime.Left = 299
+        lbl_RemainTime.Top = 216
+        lbl_RemainTime.Width = 150
 
-        lbl_Per.Height = VB6.TwipsToPixelsY(13 * VB6.TwipsPerPixelY)
-        lbl_Per.Left = VB6.TwipsToPixelsX(24 * VB6.TwipsPerPixelX)
-        lbl_Per.Top = VB6.TwipsToPixelsY(250 * VB6.TwipsPerPixelY)
-        lbl_Per.Width = VB6.TwipsToPixelsX(200 * VB6.TwipsPerPixelX)
+        lbl_Per.Height = 13
+        lbl_Per.Left = 24
+        lbl_Per.Top = 250
+        lbl_Per.Width = 200
 
-        lbl_Downsize.Height = VB6.TwipsToPixelsY(12 * VB6.TwipsPerPixelY)
-        lbl_Downsize.Left = VB6.TwipsToPixelsX(254 * VB6.TwipsPerPixelX)
-        lbl_Downsize.Top = VB6.TwipsToPixelsY(250 * VB6.TwipsPerPixelY)
-        lbl_Downsize.Width = VB6.TwipsToPixelsX(192 * VB6.TwipsPerPixelX)
+        lbl_Downsize.Height = 12
+        lbl_Downsize.Left = 254
+        lbl_Downsize.Top = 250
+        lbl_Downsize.Width = 192
 
         '===============================
         ' Canel
         '===============================
-        img_Cancel.Height = VB6.TwipsToPixelsY(28 * VB6.TwipsPerPixelY)
-        img_Cancel.Left = VB6.TwipsToPixelsX(197 * VB6.TwipsPerPixelX)
-        img_Cancel.Top = VB6.TwipsToPixelsY(283 * VB6.TwipsPerPixelY)
-        img_Cancel.Width = VB6.TwipsToPixelsX(77 * VB6.TwipsPerPixelX)
+        img_Cancel.Height = 28
+        img_Cancel.Left = 197
+        img_Cancel.Top = 283
+        img_Cancel.Width = 77
 
         '======================================================================
         ' Progress Bar Setting
         '======================================================================
-        Pic_PicPrg.Height = VB6.TwipsToPixelsY(8 * VB6.TwipsPerPixelY)
-        Pic_PicPrg.Left = VB6.TwipsToPixelsX(19 * VB6.TwipsPerPixelX)
-        Pic_PicPrg.Top = VB6.TwipsToPixelsY(235 * VB6.TwipsPerPixelY)
-        Pic_PicPrg.Width = VB6.TwipsToPixelsX(434 * VB6.TwipsPerPixelX)
+        Pic_PicPrg.Height = 8
+        Pic_PicPrg.Left = 19
+        Pic_PicPrg.Top = 235
+        Pic_PicPrg.Width = 434
 
         Img_Full_Path = My.Application.Info.DirectoryPath & "\html\img\" & Img_Full_Path
         Me.BackgroundImageLayout = Windows.Forms.ImageLayout.None
@@ -217,22 +217,18 @@ Friend Class frmDownTmp
 
         ' These sizes must match the 472, 322 passed to Trans_FormW below. Magenta there matches
         ' the form's TransparencyKey.
-        Me.Width = VB6.TwipsToPixelsX(472 * VB6.TwipsPerPixelX)
-        Me.Height = VB6.TwipsToPixelsY(322 * VB6.TwipsPerPixelY)
+        Me.Width = 472
+        Me.Height = 322
 
-        Dim WinHandle As IntPtr
-        WinHandle = Me.Handle
-        MakeWindowLayered(WinHandle.ToInt32)
+        MakeWindowLayered(Me.Handle.ToInt32)
 
         '=====================================================================
         'form trans
         '=====================================================================
         Trans_FormW(Me, RGB(255, 0, 255), 472, 322)
-        WinHandle = Me.Handle
-        ' In the Win32 SetWindowPos call, -1 makes the window topmost, and flag 3 keeps the
-        ' current size and position, so 0,0,10,10 are ignored. Timer1_Tick later passes -2 to drop
-        ' the topmost state.
-        SetWindowPos(WinHandle.ToInt32, -1, 0, 0, 10, 10, 3)
+        ' SWP_NOMOVE Or SWP_NOSIZE keeps the current size and position, so 0,0,10,10 are ignored.
+        ' Timer1_Tick later drops the topmost state.
+        SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, SWP_NOMOVE Or SWP_NOSIZE)
 
         '================================================================
         'form position
@@ -249,8 +245,6 @@ Friend Class frmDownTmp
     Private Sub frmDownTmp_MouseDown(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         ' MouseButtons.Left is &H100000, so this division gives 1 for the left button, 2 for the
         ' right and 4 for the middle.
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
 
@@ -261,8 +255,6 @@ Friend Class frmDownTmp
     End Sub
 
     Private Sub frmDownTmp_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
         Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
 
@@ -278,10 +270,6 @@ Friend Class frmDownTmp
     End Sub
 
     Private Sub frmDownTmp_MouseUp(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
-        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
-        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         Call Frm_Mouse_Drag(0)
     End Sub
     '============================================
@@ -296,10 +284,6 @@ Friend Class frmDownTmp
     End Sub
 
     Private Sub img_Cancel_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles img_Cancel.MouseMove
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
-        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
-        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         img_Cancel.Cursor = System.Windows.Forms.Cursors.Hand
 
         img_Cancel.Image = img_Cancel_o(1).Image
@@ -311,10 +295,6 @@ Friend Class frmDownTmp
     End Sub
 
     Private Sub Img_Exit_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Img_Exit.MouseMove
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
-        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
-        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         Img_Exit.Cursor = System.Windows.Forms.Cursors.Hand
     End Sub
     '======================================
@@ -339,9 +319,7 @@ Friend Class frmDownTmp
         '=============================================
         ' Form top.
         '=============================================
-        Dim WinHandle As IntPtr
-        WinHandle = Me.Handle
-        SetWindowPos(WinHandle.ToInt32, -2, 0, 0, 10, 10, 3)
+        SetWindowPos(Me.Handle.ToInt32, HWND_NOTOPMOST, 0, 0, 10, 10, SWP_NOMOVE Or SWP_NOSIZE)
 
         '=========================================
         'Label color
@@ -366,22 +344,12 @@ Friend Class frmDownTmp
         Txt_DownTmp.Focus()
     End Sub
     Private Sub Title_List_KeyDown(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Title_List.KeyDown
-        Dim KeyCode As Short = eventArgs.KeyCode
-        Dim Shift As Short = eventArgs.KeyData \ &H10000
         Txt_DownTmp.Focus()
     End Sub
     Private Sub Title_List_MouseDown(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Title_List.MouseDown
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
-        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
-        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         Txt_DownTmp.Focus()
     End Sub
     Private Sub Title_List_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Title_List.MouseMove
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
-        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
-        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         Title_List.Cursor = System.Windows.Forms.Cursors.Arrow
     End Sub
 End Class

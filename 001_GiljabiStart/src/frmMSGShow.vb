@@ -82,7 +82,7 @@ Friend Class frmMSGShow
         ' Starts at fY - 7, one full height below where it comes to rest. With fY = 1040 and
         ' Height = 132 it starts at 1033 and rests at 901.
         Me.Top = fY - Me.Height - 7 + Me.Height
-        SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, 3)
+        SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, SWP_NOMOVE Or SWP_NOSIZE)
         ' 323 by 132 must match Width and Height above. Magenta is also the designer's
         ' TransparencyKey.
         Trans_FormW(Me, RGB(255, 0, 255), 323, 132)
@@ -103,8 +103,6 @@ Friend Class frmMSGShow
         Timer1.Enabled = True
     End Sub
     Private Sub msgShow_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = eventArgs.X
         Dim Y As Single = eventArgs.Y
 
@@ -113,8 +111,6 @@ Friend Class frmMSGShow
         mouseY = Y
     End Sub
     Private Sub msgShow_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim X As Single = eventArgs.X
         Dim Y As Single = eventArgs.Y
 
@@ -143,10 +139,6 @@ Friend Class frmMSGShow
         Me.Close()
     End Sub
     Private Sub ImgExit_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles ImgExit.MouseMove
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
-        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
-        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
         ImgExit.Cursor = System.Windows.Forms.Cursors.Hand
     End Sub
    
@@ -176,17 +168,12 @@ Friend Class frmMSGShow
 
         ' The process just started can already satisfy this check and show opt4_msg1.
         If g_Find_ProcessName("autoupdate.exe") = True Then
-            Dim Lang As String = "opt4_msg1"
-            Get_Opt_Msg(Lang)
+            Get_Opt_Msg("opt4_msg1")
         End If
 
     End Sub
 
     Private Sub lbl_Msg_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles lbl_Msg.MouseMove
-        Dim Button As Short = eventArgs.Button \ &H100000
-        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
-        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
-        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
 
         If CHECK_M = True Then
             lbl_Msg.Cursor = System.Windows.Forms.Cursors.Arrow
@@ -196,8 +183,8 @@ Friend Class frmMSGShow
     End Sub
 	Private Sub Timer1_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Timer1.Tick
 
-		' Stops at fY - Height - 7. Flags 3 keep position and size, so 0, 0, 10, 10 are ignored
-		' and only the topmost order is reapplied after frmTrans shows.
+		' Stops at fY - Height - 7. SWP_NOMOVE and SWP_NOSIZE keep position and size, so 0, 0, 10,
+		' 10 are ignored and only the topmost order is reapplied after frmTrans shows.
 		If Me.Top <= fY - Me.Height - 7 Then
 			Timer1.Enabled = False
 			Form_Show = True
@@ -205,7 +192,7 @@ Friend Class frmMSGShow
 			Me.Top = fY - Me.Height - 7
 			VB6.ShowForm(Me, VB6.FormShowConstants.Modeless, frmTrans)
 			frmTrans.Show()
-			SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, 3)
+			SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, SWP_NOMOVE Or SWP_NOSIZE)
 		Else
 			' Top = fY - 7 - slide_Size rises one pixel per tick, so a 132 pixel popup takes 132
 			' ticks, at least 1.3 s at the 10 ms interval.

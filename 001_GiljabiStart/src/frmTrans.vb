@@ -26,7 +26,7 @@ Friend Class frmTrans
 		MakeWindowLayered(Me.Handle.ToInt32)
 		g_TransparentWindow(Me, Me.Left, Me.Top, 0.6!)
         Trans_FormW(Me, RGB(255, 0, 255), 335, 146)
-        SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, 3)
+        SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 10, 10, SWP_NOMOVE Or SWP_NOSIZE)
 	End Sub
 	
 	''' <summary>

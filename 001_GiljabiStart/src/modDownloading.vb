@@ -261,7 +261,7 @@ L:
                 End If
 
                 frmDownTmp.lbl_Per.Text = User_Download_Per & "%"
-                frmDownTmp.Pic_PicPrg.Width = VB6.TwipsToPixelsX(Int(434 * User_Download_Per / 100) * VB6.TwipsPerPixelX)
+                frmDownTmp.Pic_PicPrg.Width = Int(434 * User_Download_Per / 100)
                 frmDownTmp.lbl_Downsize.Text = formatSize(User_FileDown_CurSize) & " / " & formatSize(User_FileDown_TotSize)
                 GoTo L2
             ElseIf CInt(nTmpLength) > nFileLen Then
@@ -390,13 +390,13 @@ L:
             Application.DoEvents()
             '================
             frmDownTmp.lbl_Downsize.Text = formatSize(User_FileDown_CurSize) & " / " & formatSize(User_FileDown_TotSize)
-            frmDownTmp.Pic_PicPrg.Width = VB6.TwipsToPixelsX(Int(434 * User_Download_Per / 100) * VB6.TwipsPerPixelX)
+            frmDownTmp.Pic_PicPrg.Width = Int(434 * User_Download_Per / 100)
 
             Application.DoEvents()
 
             If User_FileDown_CurSize >= User_FileDown_TotSize Then
                 frmDownTmp.lbl_Downsize.Text = formatSize(User_FileDown_TotSize) & " / " & formatSize(User_FileDown_TotSize)
-                frmDownTmp.Pic_PicPrg.Width = VB6.TwipsToPixelsX(Int(434) * VB6.TwipsPerPixelX)
+                frmDownTmp.Pic_PicPrg.Width = 434
                 Application.DoEvents()
             End If
 
@@ -507,7 +507,7 @@ L4:
                 End If
 
                 frmDownTmp.lbl_Per.Text = User_Download_Per & "%"
-                frmDownTmp.Pic_PicPrg.Width = VB6.TwipsToPixelsX(Int(434 * User_Download_Per / 100) * VB6.TwipsPerPixelX)
+                frmDownTmp.Pic_PicPrg.Width = Int(434 * User_Download_Per / 100)
                 frmDownTmp.lbl_Downsize.Text = formatSize(User_FileDown_CurSize) & " / " & formatSize(User_FileDown_TotSize)
                 GoTo L2
             ElseIf CInt(nTmpLength) > nFileLen Then
@@ -616,13 +616,13 @@ L3:
                     Application.DoEvents()
                     '================
                     frmDownTmp.lbl_Downsize.Text = formatSize(User_FileDown_CurSize) & " / " & formatSize(User_FileDown_TotSize)
-                    frmDownTmp.Pic_PicPrg.Width = VB6.TwipsToPixelsX(Int(434 * User_Download_Per / 100) * VB6.TwipsPerPixelX)
+                    frmDownTmp.Pic_PicPrg.Width = Int(434 * User_Download_Per / 100)
 
                     Application.DoEvents()
 
                     If User_FileDown_CurSize >= User_FileDown_TotSize Then
                         frmDownTmp.lbl_Downsize.Text = formatSize(User_FileDown_TotSize) & " / " & formatSize(User_FileDown_TotSize)
-                        frmDownTmp.Pic_PicPrg.Width = VB6.TwipsToPixelsX(Int(434) * VB6.TwipsPerPixelX)
+                        frmDownTmp.Pic_PicPrg.Width = 434
                         Application.DoEvents()
                     End If
 

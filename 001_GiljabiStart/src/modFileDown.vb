@@ -420,9 +420,8 @@ Module modFileDown
                             If User_Download_Per < 0 Then User_Download_Per = 0
 
                             frmDownTmp.lbl_Per.Text = User_Download_Per & "%"
-                            ' Scaling by TwipsPerPixelX and converting back cancel out. The bar
-                            ' ends up Int(434 * percent / 100) pixels wide, so 50% gives 217.
-                            frmDownTmp.Pic_PicPrg.Width = Microsoft.VisualBasic.Compatibility.VB6.TwipsToPixelsX(Int(434 * CInt(User_Download_Per) / 100) * Microsoft.VisualBasic.Compatibility.VB6.TwipsPerPixelX) 'Twip 변환
+                            ' The bar is Int(434 * percent / 100) pixels wide, so 50% gives 217.
+                            frmDownTmp.Pic_PicPrg.Width = Int(434 * CInt(User_Download_Per) / 100)
                             frmDownTmp.lbl_Downsize.Text = FormatFileSize(User_FileDown_CurSize) & " / " & FormatFileSize(User_FileDown_TotSize)
 
                             '클래스 변수 파일다운로드 오류 변수 초기화
