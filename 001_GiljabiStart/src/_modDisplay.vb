@@ -28,8 +28,7 @@ Module _modDisplay
         Dim uPath As Drawing2D.GraphicsPath
         uPath = New Drawing2D.GraphicsPath
 
-        Dim i As Windows.Forms.Form = frm
-        Dim 원본 As New Rectangle(0, 0, i.Width, i.Height)
+        Dim 원본 As New Rectangle(0, 0, frm.Width, frm.Height)
 
         Dim capRC1 As Rectangle
         Dim capRC2 As Rectangle
@@ -114,8 +113,7 @@ Module _modDisplay
         Dim uPath As Drawing2D.GraphicsPath
         uPath = New Drawing2D.GraphicsPath
 
-        Dim i As Windows.Forms.Form = frm
-        Dim 원본 As New Rectangle(0, 0, i.Width, i.Height)
+        Dim 원본 As New Rectangle(0, 0, frm.Width, frm.Height)
 
         Dim capRC1 As Rectangle
         Dim capRC2 As Rectangle

@@ -22,10 +22,8 @@ Module modNew
     src_byte = System.Text.ASCIIEncoding.Default.GetBytes(src)
 
     Dim ret_byte As Byte() = New Byte(nLength - 1) {}
-    Dim nRealLength As String
     ' nStart counts from 1, and this throws when nStart - 1 + nLength passes the byte count.
     System.Array.ConstrainedCopy(src_byte, nStart - 1, ret_byte, 0, nLength)
-    nRealLength = System.Text.ASCIIEncoding.Default.GetString(ret_byte)
     MidB = System.Text.ASCIIEncoding.Default.GetString(ret_byte)
   End Function
 
